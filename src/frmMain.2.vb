@@ -3,13 +3,6 @@ Imports System.IO
 Partial Public Class frmMain
     Inherits System.Windows.Forms.Form
 
-    ''' <summary>
-    ''' The ANSI entry points marshal strings through the system code page, so a folder name with
-    ''' characters outside it cannot round-trip through the INI file.
-    ''' </summary>
-    Private Declare Function GetPrivateProfileString Lib "kernel32" Alias "GetPrivateProfileStringA" (ByVal lpAppName As String, ByVal lpKeyName As String, ByVal lpDefault As String, ByVal lpReturnedString As String, ByVal nSize As Int32, ByVal lpFileName As String) As Int32
-    Private Declare Function WritePrivateProfileString Lib "kernel32" Alias "WritePrivateProfileStringA" (ByVal lpAppName As String, ByVal lpKeyName As String, ByVal lpString As String, ByVal lpFileName As String) As Int32
-
     Private Function IniWrite(ByVal Section As String, ByVal Key As String, ByVal Value As String) As Integer
         Dim ret As Integer
         ' CommonAppDataPath is shared by all users and includes the product version, so each
@@ -144,6 +137,9 @@ Partial Public Class frmMain
         If Directory.Exists(Application.CommonAppDataPath & "\Grh_DataCal") = False Then
             Dim di As DirectoryInfo = Directory.CreateDirectory(Application.CommonAppDataPath & "\Grh_DataCal")
         End If
+        W_PATH = Application.CommonAppDataPath & "\Grh_DataWater"
+        A_PATH = Application.CommonAppDataPath & "\Grh_DataAir"
+        C_PATH = Application.CommonAppDataPath & "\Grh_DataCal"
         INI_WORK = ""
         ' On the first run both folder keys are written as C:\ so later reads find them.
         If File.Exists(Application.CommonAppDataPath & "\setting.ini") = False Then
@@ -179,7 +175,7 @@ Partial Public Class frmMain
         ' with the same name in different subfolders look identical in the list.
         Files_W = DI_W.GetFiles("*.csv", SearchOption.AllDirectories)
         For Each foo As FileInfo In Files_W
-            str = foo.ToString
+            str = foo.Name
             ' String.Replace removes ".csv" wherever it appears and is case-sensitive, so
             ' "a.csv.csv" becomes "a" and "B.CSV" stays as it is.
             lstW.Items.Add(str.Replace(".csv", ""))
@@ -187,13 +183,13 @@ Partial Public Class frmMain
         Dim DI_A As New DirectoryInfo(A_PATH)
         Files_A = DI_A.GetFiles("*.csv", SearchOption.AllDirectories)
         For Each foo As FileInfo In Files_A
-            str = foo.ToString
+            str = foo.Name
             lstA.Items.Add(str.Replace(".csv", ""))
         Next foo
         Dim DI_C As New DirectoryInfo(C_PATH)
         Files_C = DI_C.GetFiles("*.csv", SearchOption.AllDirectories)
         For Each foo As FileInfo In Files_C
-            str = foo.ToString
+            str = foo.Name
             lstC.Items.Add(str.Replace(".csv", ""))
         Next foo
         ChartClear(chtW, "水圧データ" & vbNewLine & "リストをクリックしてグラフ表示")
