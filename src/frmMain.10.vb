@@ -424,4 +424,195 @@ Partial Public Class frmMain
         rdbTogetherWA.Enabled = True 'ラジオボタンが選択出来る様にする
         rdbTogetherOA.Enabled = True 'ラジオボタンが選択出来る様にする
     End Sub
+
+    '==================================================================================
+    '1つの表にまとめて CSV保存　btnPutTogetherW_Click
+    '==================================================================================
+    Private Sub btnPutTogetherW_Click(sender As Object, e As EventArgs) Handles btnPutTogetherW.Click
+        Dim COLLECT_START(WATER_SELECT_CT - 1) As Date
+        Dim COLLECT_END(WATER_SELECT_CT - 1) As Date
+        Dim DT_END_MAX As Date
+        Dim DT_START_MIN As Date
+        Dim DT_WORK As Date
+        Dim VALUE_CT(WATER_SELECT_CT - 1) As Long
+        Dim SITE_NAME(WATER_SELECT_CT - 1) As String 'サイト名
+        Dim HEADER_NAME As String                  'ヘッダー部の文字列
+        Dim sp As TimeSpan
+        sp = Nothing
+        Dim temporary As ArrayList
+        temporary = New ArrayList
+        Dim sfd As New SaveFileDialog
+        Dim fs As FileStream
+        Dim FILE_NAME As String
+        Dim FolderName As String
+        Dim DATA_STR As String
+        Dim i As Long
+        Dim j As Long
+        Dim k As Long
+
+        btnPutTogetherW.Enabled = False
+        btnPutTogetherW.Text = "保存中"
+        rdbTogetherWW.Enabled = False
+        rdbTogetherOW.Enabled = False
+
+        '各CSVファイルの冒頭の日付と終端の日付を取得して格納
+        For i = 0 To WATER_SELECT_CT - 1
+            temporary.Clear()
+            FILE_NAME = W_PATH & "\" & lstW.Items(WATER_SELECT_ARY(i)) & ".csv"
+            Dim LFParser As New Microsoft.VisualBasic.FileIO.TextFieldParser(FILE_NAME, System.Text.Encoding.GetEncoding(932))
+            'デリミタは「,」とする 
+            LFParser.TextFieldType = Microsoft.VisualBasic.FileIO.FieldType.Delimited
+            LFParser.Delimiters = New String() {","}
+            '"で囲まれている箇所は，１つのフィールドとして扱う
+            LFParser.HasFieldsEnclosedInQuotes = True
+            '各フィールドの前後にあるスペースは削除する
+            LFParser.TrimWhiteSpace = True
+            '１行ずつフィールドを読み込む 
+            While LFParser.EndOfData = False
+                Dim LFields As String() = LFParser.ReadFields
+                temporary.Add(LFields)
+            End While
+            LFParser.Close()
+            COLLECT_START(i) = CDate(Trim(temporary.Item(9)(1)))  '収集開始
+            COLLECT_END(i) = CDate(Trim(temporary.Item(10)(1))) 'End Time of Collection is added on 20130407
+            VALUE_CT(i) = CLng(Trim(temporary.Item(11)(1)))    'Frequency of Value is added on 20130407
+            'サイト名のデータを含んでいるリストから取り出してi番目の要素に格納
+            SITE_NAME(i) = Trim(temporary.Item(1)(1))          'サイト名項目の値
+            If (i > 0) Then
+                If COLLECT_START(i) < DT_START_MIN Then
+                    DT_START_MIN = COLLECT_START(i)
+                End If
+                If COLLECT_END(i) > DT_END_MAX Then
+                    DT_END_MAX = COLLECT_END(i)
+                End If
+            Else
+                DT_START_MIN = COLLECT_START(i)
+                DT_END_MAX = COLLECT_END(i)
+            End If
+        Next
+
+        '経過時間　＝　終了時刻　－　開始時刻
+        sp = DT_END_MAX - DT_START_MIN
+
+        If sp.TotalMinutes > 100000 Then 'データ数が100000を超える場合にメッセージを表示
+            Dim dlr = MessageBox.Show("まとめた後のデータ行数が多くなる為（" & CLng(sp.TotalMinutes).ToString & " データ）、" & vbCrLf & _
+                                            "保存に時間が掛かります。" & vbCrLf & _
+                                            "保存を実行しますか？", "確認", MessageBoxButtons.YesNo, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button2)
+            If dlr = Windows.Forms.DialogResult.No Then 'いいえが選択されたとき
+                btnPutTogetherW.Enabled = True '1つの表にまとめてのボタンが押せる様になる
+                btnPutTogetherW.Text = "複数のデータを" & vbCrLf & "1つの表にまとめて" & vbCrLf & "csv保存"
+                rdbTogetherWW.Enabled = True  'ラジオボタンが選択出来る様にする
+                rdbTogetherOW.Enabled = True  'ラジオボタンが選択出来る様にする
+                Exit Sub
+            End If
+        End If
+
+        '水圧のラジオボタンがチェックされている時、水圧データのファイル名にする
+        If rdbTogetherWW.Checked = True Then
+            FolderName = "水圧データ(水圧)_ser_"
+        Else
+            FolderName = "水圧データ(温度)_ser_"
+        End If
+
+        'ファイル名にサイト名をつなげる
+        For i = 0 To WATER_SELECT_CT - 1
+            FolderName = FolderName & SITE_NAME(i)           'サイト名をフォルダ構成名に追加する
+            If i < WATER_SELECT_CT - 1 Then
+                FolderName = FolderName & ","
+            End If
+        Next
+
+        sfd.Title = "CSVファイルを保存"
+        sfd.InitialDirectory = INI_DIRECTORY_SAVE
+        sfd.Filter = "csv files (*.csv)|*.csv|All files (*.*)|*.*"
+        sfd.FilterIndex = 1  'Csvの選択状態
+        sfd.RestoreDirectory = True
+        sfd.ShowHelp = False
+        sfd.FileName = FolderName & ".csv"
+
+        If sfd.ShowDialog() = DialogResult.OK Then
+            'Fileの存在チェックと書き込み権限のチェック
+            Try
+                fs = File.OpenWrite(sfd.FileName)
+            Catch ex As System.IO.IOException
+                MessageBox.Show("ファイルが開かれているか、読取専用になっている為、保存できません。")
+                btnPutTogetherW.Text = "複数のデータを" & vbCrLf & "1つの表にまとめて" & vbCrLf & "csv保存"
+                btnPutTogetherW.Enabled = True
+                rdbTogetherWW.Enabled = True
+                rdbTogetherOW.Enabled = True
+                Exit Sub
+            End Try
+            fs.Close()
+
+            INI_DIRECTORY_SAVE = System.IO.Path.GetDirectoryName(sfd.FileName) & "\"
+            IniWrite("Setting", "IniDirectorySave", INI_DIRECTORY_SAVE)
+
+            ' Upper bound is the span in minutes, so both ends are included. For example, 10:00 to
+            ' 10:05 gives six rows.
+            Dim MEASURE_DATE_TIME(sp.TotalMinutes) As Date                        '最終的な日時データ
+            Dim Temp_DataLines(sp.TotalMinutes) As String                         'CSVファイルに出力する為の仮想データライン
+            DT_WORK = DT_START_MIN
+            For i = 0 To sp.TotalMinutes
+                MEASURE_DATE_TIME(i) = DT_WORK : DT_WORK = DT_WORK.AddMinutes(1)
+            Next
+
+            HEADER_NAME = ""                                                      'ヘッダー初期化
+            'ファイル分ループ
+            For i = 0 To WATER_SELECT_CT - 1
+                temporary.Clear()
+                FILE_NAME = W_PATH & "\" & lstW.Items(WATER_SELECT_ARY(i)) & ".csv"
+                HEADER_NAME = HEADER_NAME & lstW.Items(WATER_SELECT_ARY(i)) & ","   'サイト名取得
+                Dim LFParser As New Microsoft.VisualBasic.FileIO.TextFieldParser(FILE_NAME, System.Text.Encoding.GetEncoding(932))
+                'デリミタは「,」とする 
+                LFParser.TextFieldType = Microsoft.VisualBasic.FileIO.FieldType.Delimited
+                LFParser.Delimiters = New String() {","}
+                '"で囲まれている箇所は，１つのフィールドとして扱う
+                LFParser.HasFieldsEnclosedInQuotes = True
+                '各フィールドの前後にあるスペースは削除する
+                LFParser.TrimWhiteSpace = True
+                '１行ずつフィールドを読み込む 
+                While LFParser.EndOfData = False
+                    Dim LFields As String() = LFParser.ReadFields
+                    temporary.Add(LFields)
+                End While
+                LFParser.Close()
+                k = 0
+
+                '全時刻分ループ
+                For j = 0 To sp.TotalMinutes
+                    ' Data rows start at row 15 and are consumed in order. Rows must be ascending
+                    ' and on the minute grid; a row that never matches stops k, blanking the rest
+                    ' of that file.
+                    If k < VALUE_CT(i) Then
+                        DT_WORK = CDate(Trim(temporary.Item(15 + k)(1)) & " " & Trim(temporary.Item(15 + k)(2)))
+                        If MEASURE_DATE_TIME(j) = DT_WORK Then '同時刻なら
+                            If rdbTogetherWW.Checked = True Then
+                                ' Water pressure is copied as text from field 4, with no conversion.
+                                DATA_STR = Trim(temporary.Item(15 + k)(4))
+                            Else
+                                DATA_STR = Trim(temporary.Item(15 + k)(3))
+                            End If
+                            Temp_DataLines(j) = Temp_DataLines(j) & DATA_STR & ","
+                            k = k + 1
+                        Else
+                            Temp_DataLines(j) = Temp_DataLines(j) & ","
+                        End If
+                    Else
+                        Temp_DataLines(j) = Temp_DataLines(j) & ","
+                    End If
+                Next
+            Next
+
+            FileOpen(1, sfd.FileName, OpenMode.Output)
+            PrintLine(1, "測定日時," & HEADER_NAME)
+            For j = 0 To sp.TotalMinutes
+                PrintLine(1, MEASURE_DATE_TIME(j).ToString("yyyy/MM/dd HH:mm:ss") & "," & Temp_DataLines(j))
+            Next
+            FileClose()
+        End If
+        btnPutTogetherW.Enabled = True '1つの表にまとめてのボタンが押せる様になる
+        btnPutTogetherW.Text = "複数のデータを" & vbCrLf & "1つの表にまとめて" & vbCrLf & "csv保存"
+        rdbTogetherWW.Enabled = True 'ラジオボタンが選択出来る様にする
+        rdbTogetherOW.Enabled = True 'ラジオボタンが選択出来る様にする
+    End Sub
 End Class

@@ -379,7 +379,7 @@ Partial Public Class frmMain
     ''' only when the trimmed text holds some invalid character, so only then is the result trimmed.
     ''' </summary>
     Private Function fncKinsokuFileName(ByVal s As String) As String
-        Dim bads() As Char = System.IO.Path.GetInvalidFileNameChars()
+        Dim bads() As Char = "\/:*?""<>|".ToCharArray()
         If s.Trim.IndexOfAny(bads) >= 0 Then
             '禁則文字の置換（ファイル名 2Byteなし）
             s = fncKinsoku2Byte(s, "\", "￥")

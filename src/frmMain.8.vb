@@ -568,7 +568,23 @@ ErrExit:
         ' then left without a selection.
         If beforeIndex <> -1 Then
             lst.SelectedIndex = beforeIndex
-            W_BEFORE_INDEX = lst.SelectedIndex
+            If lst.Name = "lstW" Then
+                W_BEFORE_INDEX = lst.SelectedIndex
+            ElseIf lst.Name = "lstA" Then
+                A_BEFORE_INDEX = lst.SelectedIndex
+            ElseIf lst.Name = "lstC" Then
+                C_BEFORE_INDEX = lst.SelectedIndex
+            End If
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' P and L switch the charts (frmMain_KeyPress); they must not also move lstW's selection as a
+    ''' type-ahead.
+    ''' </summary>
+    Private Sub lstW_KeyPress(sender As Object, e As KeyPressEventArgs) Handles lstW.KeyPress
+        If "PpLl".IndexOf(e.KeyChar) <> -1 Then
+            e.Handled = True
         End If
     End Sub
 

@@ -30,7 +30,7 @@ Partial Public Class frmMain
 
         ' The site name becomes part of the file name, so characters invalid in file names are
         ' replaced with full-width look-alikes.
-        Dim spChars As Char() = Path.GetInvalidFileNameChars()
+        Dim spChars As Char() = "\/:*?""<>|".ToCharArray()
         If C_TITEN1.Trim().IndexOfAny(spChars) >= 0 Then
             C_TITEN1 = fncKinsoku2Byte(C_TITEN1, "\", "￥")
             C_TITEN1 = fncKinsoku2Byte(C_TITEN1, "/", "／")
