@@ -93,14 +93,15 @@ Friend NotInheritable Class Session
         Dim pending As New Queue(Of Object)(replies)
         Dim seen As New List(Of String)
         Dim handled As New HashSet(Of Form)
+        Dim unexpected As Boolean = False
         Using timer As New Windows.Forms.Timer With {.Interval = 100}
             AddHandler timer.Tick,
                 Sub()
                     For Each open As Form In Application.OpenForms.Cast(Of Form)().ToList()
                         If Not open.Modal OrElse handled.Contains(open) OrElse Not open.Visible Then Continue For
                         handled.Add(open)
-                        If pending.Count = 0 Then Throw New InvalidOperationException("Unexpected dialog: " & open.Text)
-                        Reply(open, pending.Dequeue(), seen)
+                        Reply(open, If(pending.Count = 0, DialogResult.Cancel, pending.Dequeue()), seen)
+                        If pending.Count = 0 AndAlso seen.Count > replies.Length Then unexpected = True
                         Exit For
                     Next
                 End Sub
@@ -108,6 +109,7 @@ Friend NotInheritable Class Session
             action()
             Application.DoEvents()
         End Using
+        If unexpected Then Throw New InvalidOperationException("Unexpected dialog(s), cancelled: " & String.Join(" / ", seen))
         If pending.Count > 0 Then Throw New InvalidOperationException(pending.Count & " dialog(s) never opened; seen: " & String.Join(" / ", seen))
         Return seen
     End Function
@@ -143,7 +145,7 @@ Friend NotInheritable Class Session
     ''' <summary>
     ''' Writes a logger file in Shift_JIS: the 13 header rows, a blank row and the column row, then
     ''' one row a reading from start, interval minutes apart. Corrected files repeat the header in
-    ''' column 9 for the barometric logger and add a reference pressure column.
+    ''' column 9 for the barometric logger and add the reference pressure and level columns.
     ''' </summary>
     Public Shared Function WriteLogger(name As String, serial As String, site As String, start As Date,
                                        pressures As Double(), Optional temperatures As Double() = Nothing,
@@ -161,11 +163,11 @@ Friend NotInheritable Class Session
             text.AppendLine()
         Next
         text.AppendLine(",")
-        text.AppendLine("番号,日付,時間,温度,圧力" & If(airPressures Is Nothing, "", ",基準大気圧"))
+        text.AppendLine("番号,日付,時間,温度,圧力" & If(airPressures Is Nothing, "", ",基準大気圧,補正後水位"))
         For i As Integer = 0 To pressures.Length - 1
             Dim t As Date = start.AddMinutes(interval * i)
             text.Append($"{i + 1},{t:yyyy/MM/dd},{t:HH:mm:ss},{If(temperatures Is Nothing, 20.0, temperatures(i))},{pressures(i)}")
-            If airPressures IsNot Nothing Then text.Append("," & airPressures(i))
+            If airPressures IsNot Nothing Then text.Append($",{airPressures(i)},=(E{i + 16}-F{i + 16})*0.10197")
             text.AppendLine()
         Next
         Dim file As String = Path.Combine(Folder, name)
