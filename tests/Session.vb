@@ -79,6 +79,13 @@ Friend NotInheritable Class Session
         Raise(list, "Click", EventArgs.Empty)
     End Sub
 
+    ''' <summary>Types one character into a control, as the key message reaches it.</summary>
+    Public Shared Sub TypeKey(target As Control, key As Char)
+        Dim args As Object() = {Message.Create(target.Handle, &H102, New IntPtr(AscW(key)), IntPtr.Zero)}
+        GetType(Control).GetMethod("ProcessKeyMessage", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(target, args)
+        Application.DoEvents()
+    End Sub
+
     Public Shared Sub Mouse(target As Control, eventName As String, button As MouseButtons, x As Integer, y As Integer)
         Raise(target, eventName, New MouseEventArgs(button, 1, x, y, 0))
     End Sub
