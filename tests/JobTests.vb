@@ -32,7 +32,6 @@ Public Class JobTests
                 End Using
                 Dim ini As String = Path.Combine(Application.CommonAppDataPath, "setting.ini")
                 Assert.Contains("IniDirectoryRead=C:\", File.ReadAllText(ini))
-                File.WriteAllText(ini, "[Setting]" & vbCrLf & "IniDirectoryRead=/data/read/" & vbCrLf & "IniDirectorySave=/data/save/" & vbCrLf)
                 Using s As Session = WithStoredFiles()
                     Assert.Equal({WaterName}, s.Form.lstW.Items.Cast(Of String)())
                     Assert.Equal({AirName}, s.Form.lstA.Items.Cast(Of String)())
