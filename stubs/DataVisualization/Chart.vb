@@ -350,8 +350,6 @@ Namespace System.Windows.Forms.DataVisualization.Charting
 
         Protected Overrides Sub OnPaint(e As PaintEventArgs)
             Dim g As Graphics = e.Graphics
-            ' DrawToBitmap clips to the control's place on its form; the picture is the whole chart.
-            g.ResetClip()
             g.Clear(BackColor)
             Dim y As Single = Gap
             For Each line As String In TitleLines()
@@ -378,7 +376,8 @@ Namespace System.Windows.Forms.DataVisualization.Charting
                 DrawYAxis(g, area.AxisY2, plot, plot.Right, False)
             End If
 
-            g.SetClip(plot)
+            Dim unclipped As Drawing2D.GraphicsState = g.Save()
+            g.SetClip(plot, Drawing2D.CombineMode.Intersect)
             For Each s As Series In Series
                 Dim yAxis As Axis = If(s.YAxisType = AxisType.Secondary, area.AxisY2, area.AxisY)
                 Dim shown As New List(Of PointF)
@@ -397,7 +396,7 @@ Namespace System.Windows.Forms.DataVisualization.Charting
                     End If
                 End Using
             Next
-            g.ResetClip()
+            g.Restore(unclipped)
         End Sub
 
         Private Sub DrawXAxis(g As Graphics, axis As Axis, plot As RectangleF)
