@@ -127,9 +127,9 @@ Namespace System.Windows.Forms.DataVisualization.Charting
     Public Class ChartArea
         Inherits ChartElement
 
-        Public ReadOnly Property AxisX As New Axis(Me, False)
-        Public ReadOnly Property AxisY As New Axis(Me, True)
-        Public ReadOnly Property AxisY2 As New Axis(Me, True)
+        Public ReadOnly Property AxisX As New Axis(Me)
+        Public ReadOnly Property AxisY As New Axis(Me)
+        Public ReadOnly Property AxisY2 As New Axis(Me)
 
         Friend Sub Redraw()
             Changed()
@@ -138,16 +138,14 @@ Namespace System.Windows.Forms.DataVisualization.Charting
 
     Public Class Axis
         Private ReadOnly Area As ChartArea
-        Private ReadOnly Vertical As Boolean
         Private minimumValue As Double = Double.NaN
         Private maximumValue As Double = Double.NaN
         Private lineColorValue As Color = Color.Black
         ' Where the axis was last drawn: its pixel span and the values at its two ends.
         Friend DrawnStart, DrawnEnd, DrawnMinimum, DrawnMaximum As Double
 
-        Friend Sub New(area As ChartArea, vertical As Boolean)
+        Friend Sub New(area As ChartArea)
             Me.Area = area
-            Me.Vertical = vertical
         End Sub
 
         Public ReadOnly Property LabelStyle As New LabelStyle
@@ -248,7 +246,6 @@ Namespace System.Windows.Forms.DataVisualization.Charting
         End Property
     End Class
 
-    <DefaultEvent("Click")>
     Public Class Chart
         Inherits Control
         Implements ISupportInitialize
