@@ -129,9 +129,9 @@ Partial Public Class frmMain
             'Fileの存在チェックと書き込み権限のチェック
             Try
                 ' Opened and closed at once only to test that the target can be written. OpenWrite
-                ' creates the file if it does not exist. Only IOException is handled here.
+                ' creates the file if it does not exist. An open or read-only file is refused here.
                 fs = File.OpenWrite(sfd.FileName)
-            Catch ex As System.IO.IOException
+            Catch ex As Exception When TypeOf ex Is System.IO.IOException OrElse TypeOf ex Is UnauthorizedAccessException
                 MessageBox.Show("ファイルが開かれているか、読取専用になっている為、保存できません。")
                 btnPutTogetherC.Enabled = True '1つの表にまとめてのボタンが押せる様になる
                 btnPutTogetherC.Text = "複数のデータを" & vbCrLf & "1つの表にまとめて" & vbCrLf & "csv保存"
@@ -342,7 +342,7 @@ Partial Public Class frmMain
             'Fileの存在チェックと書き込み権限のチェック
             Try
                 fs = File.OpenWrite(sfd.FileName)
-            Catch ex As System.IO.IOException
+            Catch ex As Exception When TypeOf ex Is System.IO.IOException OrElse TypeOf ex Is UnauthorizedAccessException
                 MessageBox.Show("ファイルが開かれているか、読取専用になっている為、保存できません。")
                 btnPutTogetherA.Text = "複数のデータを" & vbCrLf & "1つの表にまとめて" & vbCrLf & "csv保存"
                 btnPutTogetherA.Enabled = True
@@ -534,7 +534,7 @@ Partial Public Class frmMain
             'Fileの存在チェックと書き込み権限のチェック
             Try
                 fs = File.OpenWrite(sfd.FileName)
-            Catch ex As System.IO.IOException
+            Catch ex As Exception When TypeOf ex Is System.IO.IOException OrElse TypeOf ex Is UnauthorizedAccessException
                 MessageBox.Show("ファイルが開かれているか、読取専用になっている為、保存できません。")
                 btnPutTogetherW.Text = "複数のデータを" & vbCrLf & "1つの表にまとめて" & vbCrLf & "csv保存"
                 btnPutTogetherW.Enabled = True

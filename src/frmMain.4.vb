@@ -157,7 +157,7 @@ Partial Public Class frmMain
         Dim t5 As String
 
         'ファイル名の拡張子チェック
-        If System.IO.Path.GetExtension(fn) <> ".csv" Then
+        If System.IO.Path.GetExtension(fn).ToLower() <> ".csv" Then
             Return "e1"
         End If
 
@@ -172,13 +172,17 @@ Partial Public Class frmMain
         GIKU_txt.TrimWhiteSpace = True                                              '各フィールドの前後にあるスペースを削除するかどうかを設定します。
 
         Dim fields() As String
-        ' Only the 13 header rows are read; the data rows are not parsed here.
-        For I As Integer = 1 To 13
-            fields = GIKU_txt.ReadFields()
-            GIKU_txt_data.Add(fields)
-        Next
-
-        GIKU_txt.Close()
+        ' Only the 13 header rows are read; the data rows are not parsed here. A row past the end
+        ' of a shorter file is kept empty, so reading its fields is refused below like a missing
+        ' field.
+        Try
+            For I As Integer = 1 To 13
+                fields = GIKU_txt.ReadFields()
+                GIKU_txt_data.Add(If(fields, New String() {}))
+            Next
+        Finally
+            GIKU_txt.Close()
+        End Try
 
         ' 補正チェック
         If a = 2 Then
@@ -320,6 +324,8 @@ Partial Public Class frmMain
                 t5 = T3.ToString("yyyy/MM/dd") + " " + T3.ToString("HH:mm")
             End If
         Catch ex As IndexOutOfRangeException
+            Return "e5"
+        Catch ex As InvalidCastException
             Return "e5"
         End Try
 

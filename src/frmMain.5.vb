@@ -291,10 +291,10 @@ Partial Public Class frmMain
                     ' This copies the whole file unchanged, including rows outside the range shown
                     ' in the chart. It overwrites an existing target.
                     IO.File.Copy(strFile, SaveFileDialog1.FileName, True)
-                Catch ex As IO.IOException
+                Catch ex As Exception When TypeOf ex Is IO.IOException OrElse TypeOf ex Is UnauthorizedAccessException
                     MessageBox.Show("ファイルが開かれています。ファイルを閉じて、再度「Csv保存」を行って下さい。")
                 End Try
-                ' The save folder is remembered even if the copy failed with IOException.
+                ' The save folder is remembered even if the copy failed.
                 INI_DIRECTORY_SAVE = Path.GetDirectoryName(SaveFileDialog1.FileName) + "\"
                 IniWrite("Setting", "IniDirectorySave", INI_DIRECTORY_SAVE)
             End If
@@ -330,7 +330,7 @@ Partial Public Class frmMain
                     ' This copies the whole file unchanged, including rows outside the range shown
                     ' in the chart. It overwrites an existing target.
                     IO.File.Copy(strFile, SaveFileDialog1.FileName, True)
-                Catch ex As IO.IOException
+                Catch ex As Exception When TypeOf ex Is IO.IOException OrElse TypeOf ex Is UnauthorizedAccessException
                     MessageBox.Show("ファイルが開かれています。ファイルを閉じて、再度「Csv保存」を行って下さい。")
                 End Try
                 INI_DIRECTORY_SAVE = Path.GetDirectoryName(SaveFileDialog1.FileName) + "\"
@@ -452,12 +452,12 @@ Partial Public Class frmMain
                 sr.Close()
                 sw.Close()
                 Try
-                    ' The temp file is deleted only after the copy succeeds.
                     IO.File.Copy(fileName, SaveFileDialog1.FileName, True)
-                    Call File.Delete(fileName)
-                Catch ex As IO.IOException
+                Catch ex As Exception When TypeOf ex Is IO.IOException OrElse TypeOf ex Is UnauthorizedAccessException
                     MessageBox.Show("ファイルが開かれています。ファイルを閉じて、再度「Csv保存」を行って下さい。")
                 End Try
+                ' The temp file is deleted whether or not the copy succeeded.
+                Call File.Delete(fileName)
                 INI_DIRECTORY_SAVE = Path.GetDirectoryName(SaveFileDialog1.FileName) + "\"
                 IniWrite("Setting", "IniDirectorySave", INI_DIRECTORY_SAVE)
             End If

@@ -237,6 +237,12 @@ Public Class JobTests
                     Dim second As String = Path.Combine(Folder, "c2.csv")
                     Answer(Sub() s.Form.btnCsvSaveC.PerformClick(), second)
                     Assert.Equal(lines, File.ReadAllLines(second, Text.Encoding.GetEncoding(932)))
+                    ' A read-only target gets the message, not an unhandled error.
+                    Lock(second)
+                    ClickItem(s.Form.lstA, 0)
+                    For Each button As Button In {s.Form.btnCsvSaveW, s.Form.btnCsvSaveA, s.Form.btnCsvSaveC}
+                        Assert.Contains("ファイルが開かれています。ファイルを閉じて、再度「Csv保存」を行って下さい。", Answer(Sub() button.PerformClick(), second, DialogResult.OK, DialogResult.OK))
+                    Next
                 End Using
             End Sub)
     End Sub
@@ -359,6 +365,14 @@ Public Class JobTests
                     Assert.Equal("2026/01/01 10:01:00,6,6,,", File.ReadAllLines(target & "a")(2))
                     Answer(Sub() s.Form.btnPutTogetherC.PerformClick(), target & "c")
                     Assert.Equal("2026/01/01 10:01:00," & CStr(10 * 0.10197) & "," & CStr(1 * 0.10197) & ",,", File.ReadAllLines(target & "c")(2))
+                    ' A read-only target is refused with a message, and the button can be pressed again.
+                    Dim locked As String = Path.Combine(Folder, "locked.csv")
+                    File.WriteAllText(locked, "")
+                    Lock(locked)
+                    For Each button As Button In {s.Form.btnPutTogetherW, s.Form.btnPutTogetherA, s.Form.btnPutTogetherC}
+                        Assert.Contains("ファイルが開かれているか、読取専用になっている為、保存できません。", Answer(Sub() button.PerformClick(), locked, DialogResult.OK, DialogResult.OK))
+                        Assert.True(button.Enabled)
+                    Next
                 End Using
             End Sub)
     End Sub

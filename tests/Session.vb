@@ -1,3 +1,4 @@
+Imports System.Diagnostics
 Imports System.Collections.Concurrent
 Imports System.Reflection
 Imports System.Text
@@ -50,6 +51,7 @@ Friend NotInheritable Class Session
     ''' <summary>Starts the program; with fresh, the storage and setting.ini are removed first.</summary>
     Public Sub New(Optional fresh As Boolean = True)
         If fresh Then
+            If Directory.Exists(Folder) Then Process.Start("chattr", "-R -i " & Folder).WaitForExit()
             If Directory.Exists(Application.CommonAppDataPath) Then Directory.Delete(Application.CommonAppDataPath, True)
             If Directory.Exists(Folder) Then Directory.Delete(Folder, True)
         End If
@@ -57,6 +59,11 @@ Friend NotInheritable Class Session
         Form = New frmMain()
         Form.Show()
         Application.DoEvents()
+    End Sub
+
+    ''' <summary>Makes a file read-only even for root, as the read-only attribute makes it on Windows.</summary>
+    Public Shared Sub Lock(file As String)
+        Process.Start("chattr", "+i " & file).WaitForExit()
     End Sub
 
     Public Shared ReadOnly Property Storage(kind As String) As String
@@ -141,7 +148,8 @@ Friend NotInheritable Class Session
         If press Is Nothing Then
             dialog.DialogResult = CType(reply, DialogResult)
         Else
-            press.PerformClick()
+            ' Pressed after this tick, so the timer can answer a dialog that the press opens.
+            dialog.BeginInvoke(New Action(AddressOf press.PerformClick))
         End If
     End Sub
 
