@@ -55,11 +55,14 @@ Partial Public Class frmMain
             '各フィールドの前後にあるスペースは削除する
             LFParser.TrimWhiteSpace = True
             '１行ずつフィールドを読み込む 
-            While LFParser.EndOfData = False
-                Dim LFields As String() = LFParser.ReadFields
-                temporary.Add(LFields)
-            End While
-            LFParser.Close()
+            Try
+                While LFParser.EndOfData = False
+                    Dim LFields As String() = LFParser.ReadFields
+                    temporary.Add(LFields)
+                End While
+            Finally
+                LFParser.Close()
+            End Try
             ' Header layout is fixed: row 1 field 1 is the site name, rows 9 and 10 are the
             ' collection start and end, and row 11 is the number of data rows. A file with fewer
             ' rows throws here.
@@ -274,11 +277,14 @@ Partial Public Class frmMain
             '各フィールドの前後にあるスペースは削除する
             LFParser.TrimWhiteSpace = True
             '１行ずつフィールドを読み込む 
-            While LFParser.EndOfData = False
-                Dim LFields As String() = LFParser.ReadFields
-                temporary.Add(LFields)
-            End While
-            LFParser.Close()
+            Try
+                While LFParser.EndOfData = False
+                    Dim LFields As String() = LFParser.ReadFields
+                    temporary.Add(LFields)
+                End While
+            Finally
+                LFParser.Close()
+            End Try
             ' Same fixed header layout as the corrected-data files: site name in row 1, start and
             ' end in rows 9 and 10, row count in row 11.
             COLLECT_START(i) = CDate(Trim(temporary.Item(9)(1)))  '収集開始
@@ -468,11 +474,14 @@ Partial Public Class frmMain
             '各フィールドの前後にあるスペースは削除する
             LFParser.TrimWhiteSpace = True
             '１行ずつフィールドを読み込む 
-            While LFParser.EndOfData = False
-                Dim LFields As String() = LFParser.ReadFields
-                temporary.Add(LFields)
-            End While
-            LFParser.Close()
+            Try
+                While LFParser.EndOfData = False
+                    Dim LFields As String() = LFParser.ReadFields
+                    temporary.Add(LFields)
+                End While
+            Finally
+                LFParser.Close()
+            End Try
             COLLECT_START(i) = CDate(Trim(temporary.Item(9)(1)))  '収集開始
             COLLECT_END(i) = CDate(Trim(temporary.Item(10)(1))) 'End Time of Collection is added on 20130407
             VALUE_CT(i) = CLng(Trim(temporary.Item(11)(1)))    'Frequency of Value is added on 20130407

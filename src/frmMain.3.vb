@@ -49,16 +49,18 @@ Partial Public Class frmMain
         Log_Data.TrimWhiteSpace = True
 
         '１レコードずつ、読み込んでいく
-        While Log_Data.EndOfData = False
+        Try
+            While Log_Data.EndOfData = False
 
-            ' Every row, header or data, is kept as its own string array. Header values are read
-            ' by row index, with the value in column 1.
-            arr = Log_Data.ReadFields()                     '１レコード分を配列へ
-            ar_line.Add(arr)                                '配列を配列へ １行を１項目へ
-        End While
-
-        'CSVファイルをクローズする
-        Log_Data.Close()
+                ' Every row, header or data, is kept as its own string array. Header values are read
+                ' by row index, with the value in column 1.
+                arr = Log_Data.ReadFields()                     '１レコード分を配列へ
+                ar_line.Add(arr)                                '配列を配列へ １行を１項目へ
+            End While
+        Finally
+            'CSVファイルをクローズする
+            Log_Data.Close()
+        End Try
 
         If cht.Name = "chtW" Then
 
@@ -159,9 +161,9 @@ Partial Public Class frmMain
         End If
 
         ' These start values are replaced by the first reading only when it lies inside them. The
-        ' pressure maximum stays at -50 if every reading is lower, and the minimum stays at 10000
+        ' pressure maximum stays at -10000 if every reading is lower, and the minimum stays at 10000
         ' if every reading is higher.
-        Dim d_kpa_max As Single = -50              '水圧最大値用
+        Dim d_kpa_max As Single = -10000           '水圧最大値用
         Dim d_kpa_min As Single = 10000            '水圧最小値用
 
         ' Same rule for temperature: the minimum starts at 1000 and the maximum at -250.
@@ -392,17 +394,19 @@ Partial Public Class frmMain
             Dim rec_interval As TimeSpan 'レコード間隔 
             Dim hoseigo_end_jkn As DateTime  '補正後の水位データ終了時刻
 
-            ' The interval text must contain "min" or "hour": "10min" gives 10 minutes and "2hour"
-            ' gives 120 minutes.
-            If C_INTERVAL_2.IndexOf("min") <> -1 Then
+            ' The interval text must contain "sec", "min" or "hour": "30sec" gives 30 seconds,
+            ' "10min" 600 seconds and "2hour" 7200 seconds.
+            If C_INTERVAL_2.IndexOf("sec") <> -1 Then
                 ' The remaining digits are converted to Long on assignment.
-                int_time_span = Replace(C_INTERVAL_2, "min", "")
+                int_time_span = Replace(C_INTERVAL_2, "sec", "")
+            ElseIf C_INTERVAL_2.IndexOf("min") <> -1 Then
+                int_time_span = CLng(Replace(C_INTERVAL_2, "min", "")) * 60
             ElseIf C_INTERVAL_2.IndexOf("hour") <> -1 Then
-                int_time_span = CLng(Replace(C_INTERVAL_2, "hour", "")) * 60
+                int_time_span = CLng(Replace(C_INTERVAL_2, "hour", "")) * 3600
             End If
             ' The TimeSpan arguments are days, hours, minutes and seconds, so int_time_span is
-            ' read as minutes.
-            rec_interval = New TimeSpan(0, 0, int_time_span, 0)
+            ' read as seconds.
+            rec_interval = New TimeSpan(0, 0, 0, int_time_span)
             dt1 = Date.Parse(C_STA_2)
             hoseigo_end_jkn = Date.Parse(C_STO_2)
             ' Steps from the air logger's start in whole intervals and keeps the last time not

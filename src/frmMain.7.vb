@@ -449,13 +449,14 @@ B:
                     Dim all_MIN_o As Single
                     Dim WK_CNT As Long
 
-                    all_MAX = -50.0
+                    all_MAX = -10000.0
                     all_MIN = 10000.0
                     all_MIN_o = 1000
                     all_MAX_o = -250
 
                     ' Primary axis range from C_SUII_OFS, secondary from C_ONDO, with the same
-                    ' start bounds, margin and flat-range widening as the water chart.
+                    ' margin and flat-range widening as the water chart. The level's maximum
+                    ' starts at -10000, as an offset can put every level below -50.
                     For WK_CNT = C_X_MIN_NOW - 1 To C_X_MAX_NOW - 1
                         If C_SUII_OFS(WK_CNT) > all_MAX Then
                             all_MAX = C_SUII_OFS(WK_CNT)

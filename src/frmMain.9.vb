@@ -80,11 +80,14 @@ Partial Public Class frmMain
         MyReader.Delimiters = New String() {","}                        'デリミタ（カンマ）の指定
         MyReader.HasFieldsEnclosedInQuotes = True                       'フィールドの区切りにダブルクォーテーションを使用するよう設定
         MyReader.TrimWhiteSpace = True                                  'フィールドのスペースを削除するよう設定
-        While MyReader.EndOfData = False                                'すべて読み込むまでループ
-            A_LINEDATA = MyReader.ReadFields()                          '読み込み
-            empdata.Add(A_LINEDATA)                                     'データをArrayListクラスに追加
-        End While
-        MyReader.Close()
+        Try
+            While MyReader.EndOfData = False                                'すべて読み込むまでループ
+                A_LINEDATA = MyReader.ReadFields()                          '読み込み
+                empdata.Add(A_LINEDATA)                                     'データをArrayListクラスに追加
+            End While
+        Finally
+            MyReader.Close()
+        End Try
 
         Dim W_DATE_SUB As Date = W_STA
         Dim W_CT_SUB2 As String = W_CT
@@ -93,9 +96,11 @@ Partial Public Class frmMain
         '測定インターバル変換
         Dim W_INTERVAL_SUB As Double
         Dim W_INTERVAL_SUB2 As String
-        ' Converts the interval to seconds, so "10min" gives 600 and "1hour" gives 3600. Any other
-        ' unit leaves W_INTERVAL_SUB2 unset.
-        If W_INTERVAL.IndexOf("min") <> -1 Then
+        ' Converts the interval to seconds, so "30sec" gives 30, "10min" 600 and "1hour" 3600.
+        If W_INTERVAL.IndexOf("sec") <> -1 Then
+            W_INTERVAL_SUB = Replace(W_INTERVAL, "sec", "")
+            W_INTERVAL_SUB2 = W_INTERVAL_SUB.ToString
+        ElseIf W_INTERVAL.IndexOf("min") <> -1 Then
             W_INTERVAL_SUB = Replace(W_INTERVAL, "min", "") * 60
             W_INTERVAL_SUB2 = W_INTERVAL_SUB.ToString
         ElseIf W_INTERVAL.IndexOf("hour") <> -1 Then
@@ -110,14 +115,15 @@ Partial Public Class frmMain
         ' unit, row 12 record count, and data from row 16 (index 15).
         Dim W_DATESTA As Date = empdata(9)(1)
         Dim W_DATESTO2 As Date
-        If empdata(5)(1).indexof("sec") <> -1 Then
-            W_DATESTO2 = W_DATESTA.AddSeconds(Replace(empdata(5)(1), "sec", "") * (W_CT_SUB2 - 1))
-        ElseIf empdata(5)(1).indexof("min") <> -1 Then
-            W_DATESTO2 = W_DATESTA.AddMinutes(Replace(empdata(5)(1), "min", "") * (W_CT_SUB2 - 1))
-        ElseIf empdata(5)(1).indexof("hour") <> -1 Then
-            W_DATESTO2 = W_DATESTA.AddHours(Replace(empdata(5)(1), "hour", "") * (W_CT_SUB2 - 1))
-        End If
+        ' The reference's last time steps its own record count from its start.
         W_CT_SUB3 = Trim(empdata(11)(1))
+        If empdata(5)(1).indexof("sec") <> -1 Then
+            W_DATESTO2 = W_DATESTA.AddSeconds(Replace(empdata(5)(1), "sec", "") * (W_CT_SUB3 - 1))
+        ElseIf empdata(5)(1).indexof("min") <> -1 Then
+            W_DATESTO2 = W_DATESTA.AddMinutes(Replace(empdata(5)(1), "min", "") * (W_CT_SUB3 - 1))
+        ElseIf empdata(5)(1).indexof("hour") <> -1 Then
+            W_DATESTO2 = W_DATESTA.AddHours(Replace(empdata(5)(1), "hour", "") * (W_CT_SUB3 - 1))
+        End If
 
         '測定レコード数分の配列を定義
         Dim W_KATABAN_SUB(W_CT_SUB3 - 1) As String
@@ -129,7 +135,7 @@ Partial Public Class frmMain
 
         'wDATE配列定義
         '測定開始日時を配列に格納（0）
-        W_DATE(0) = W_DATE_SUB
+        If W_CT_SUB > 0 Then W_DATE(0) = W_DATE_SUB
         ' W_DATE(i) = start + i × interval. Output timestamps are stepped the same way, so the two
         ' must stay in step.
         For wi = 0 To CInt(W_CT_SUB2) - 1

@@ -30,14 +30,16 @@ Partial Public Class frmMain
         'ひととおり読込んでみる
         Dim i As Long
         ' Only the first two of these header lines are looked at below.
-        For i = 1 To 12
-            Dim fields As String()
-            fields = fp.ReadFields()
-            datas.Add(fields)
-        Next
-
-        'ファイルを閉じる
-        fp.Close()
+        Try
+            For i = 1 To 12
+                Dim fields As String()
+                fields = fp.ReadFields()
+                datas.Add(fields)
+            Next
+        Finally
+            'ファイルを閉じる
+            fp.Close()
+        End Try
 
 
         Dim isVe As Boolean
@@ -82,12 +84,12 @@ Partial Public Class frmMain
                     C_WATER_OFS = dtstr
                     Dim c_su_max, c_su_min, c_su_max2, c_su_min2 As Single
                     Dim c_o_max, c_o_min, c_o_max2, c_o_min2 As Single
-                    c_su_max = -50.0
+                    c_su_max = -10000.0
                     c_su_min = 10000.0
                     c_o_max = 1000.0
                     c_o_min = -250.0
 
-                    c_su_max2 = -50.0
+                    c_su_max2 = -10000.0
                     c_su_min2 = 10000.0
                     c_o_max2 = 1000.0
                     c_o_min2 = -250.0

@@ -66,21 +66,45 @@ Public Class RuleTests
     End Sub
 
     <Fact>
-    Public Sub CorrectionTakesLastOrFirstBarometricValueOutsideItsPeriod()
+    Public Sub CorrectionTakesLastFirstOrMatchingBarometricValueByItsPeriod()
         Run(Sub()
                 Using s As New Session()
                     Drop(s.Form.lstW, WriteLogger("w.csv", "W001", "川", Start, {110.0, 111.0, 112.0}))
                     ' Each barometric file is of a water model, so the barometric list asks first.
                     Answer(Sub() Drop(s.Form.lstA, WriteLogger("before.csv", "AIR1", "朝", Start.AddHours(-2), {90.0, 91.0, 92.0}, interval:=2)), DialogResult.Yes)
                     Answer(Sub() Drop(s.Form.lstA, WriteLogger("after.csv", "AIR1", "夜", Start.AddHours(2), {80.0, 81.0, 82.0}, interval:=2)), DialogResult.Yes)
+                    ' Ends at 10:09 with more records than the water file has readings, so 10:00 to 10:02 match.
+                    Answer(Sub() Drop(s.Form.lstA, WriteLogger("longer.csv", "AIR1", "昼", Start.AddMinutes(-5), Enumerable.Repeat(95.0, 14).Concat({99.0}).ToArray())), DialogResult.Yes)
                     ClickItem(s.Form.lstW, 0)
                     Dim stored As String = Path.Combine(Storage("Cal"), "W001(水圧)-AIR1(大気圧)┃10m┃川┃2026／01／01 10：00～2026／01／01 10：02.csv")
-                    Dim expected As New Dictionary(Of String, String) From {{"朝", "92"}, {"夜", "80"}}
+                    Dim expected As New Dictionary(Of String, String) From {{"朝", "92"}, {"夜", "80"}, {"昼", "95"}}
                     For Each site As String In expected.Keys
                         ClickItem(s.Form.lstA, s.Form.lstA.Items.Cast(Of String)().ToList().FindIndex(Function(name) name.Contains(site)))
                         Answer(Sub() s.Form.btnC.PerformClick(), If(File.Exists(stored), {CObj(DialogResult.Yes)}, {}))
                         Assert.All(File.ReadAllLines(stored, Text.Encoding.GetEncoding(932)).Skip(15), Sub(line) Assert.Equal(expected(site), line.Split(","c)(5)))
                     Next
+                End Using
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub CorrectionTakesIntervalsInSeconds()
+        Run(Sub()
+                Using s As New Session()
+                    Dim enc As Text.Encoding = Text.Encoding.GetEncoding(932)
+                    For Each file As String In {WriteLogger("w.csv", "W001", "川", Start, {110.0, 111.0, 112.0}), WriteLogger("a.csv", "AIR1", "屋上", Start, {100.0, 101.0, 102.0})}
+                        IO.File.WriteAllText(file, IO.File.ReadAllText(file, enc).Replace(",1min", ",60sec"), enc)
+                    Next
+                    Drop(s.Form.lstW, Path.Combine(Folder, "w.csv"))
+                    Answer(Sub() Drop(s.Form.lstA, Path.Combine(Folder, "a.csv")), DialogResult.Yes)
+                    ClickItem(s.Form.lstW, 0)
+                    ClickItem(s.Form.lstA, 0)
+                    s.Form.btnC.PerformClick()
+                    Dim stored As String = Path.Combine(Storage("Cal"), s.Form.lstC.Items(0) & ".csv")
+                    Assert.Equal({"10:0:0,100", "10:1:0,101", "10:2:0,102"}, IO.File.ReadAllLines(stored, enc).Skip(15).Select(Function(line) line.Split(","c)(2) & "," & line.Split(","c)(5)))
+                    ClickItem(s.Form.lstC, 0)
+                    Raise(s.Form.chtC, "DoubleClick", EventArgs.Empty)
+                    Assert.Contains("┃全測定期間=2026／01／01 10：00～2026／01／01 10：02", s.Form.chtC.Titles(0).Text.Split({vbCrLf}, StringSplitOptions.None)(5))
                 End Using
             End Sub)
     End Sub
