@@ -87,7 +87,7 @@ Public Class JobTests
         Run(Sub()
                 Using s As New Session()
                     Dim water As String = WriteLogger("w.csv", "W001", "川", Start, {100.0, 101.0})
-                    Raise(s.Form.lstW, "DragDrop", New DragEventArgs(New DataObject(DataFormats.FileDrop, {water}), 0, 0, 0, DragDropEffects.Copy, DragDropEffects.Copy))
+                    Drop(s.Form.lstW, water)
                     Assert.Equal({"W001┃10m┃川┃2026／01／01 10：00～2026／01／01 10：01"}, s.Form.lstW.Items.Cast(Of String)())
                     Assert.Contains("IniDirectoryRead=" & Folder & "\", File.ReadAllText(Path.Combine(Application.CommonAppDataPath, "setting.ini")))
                 End Using

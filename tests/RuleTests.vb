@@ -6,10 +6,6 @@ Public Class RuleTests
 
     Private Shared ReadOnly Start As New Date(2026, 1, 1, 10, 0, 0)
 
-    Private Shared Sub Drop(list As ListBox, file As String)
-        Raise(list, "DragDrop", New DragEventArgs(New DataObject(DataFormats.FileDrop, {file}), 0, 0, 0, DragDropEffects.Copy, DragDropEffects.Copy))
-    End Sub
-
     <Fact>
     Public Sub FileCheckRefusesOrAsksAsItShould()
         Run(Sub()
@@ -92,16 +88,18 @@ Public Class RuleTests
         Run(Sub()
                 Using s As New Session()
                     Dim enc As Text.Encoding = Text.Encoding.GetEncoding(932)
-                    For Each file As String In {WriteLogger("w.csv", "W001", "川", Start, {110.0, 111.0, 112.0}), WriteLogger("a.csv", "AIR1", "屋上", Start, {100.0, 101.0, 102.0})}
-                        IO.File.WriteAllText(file, IO.File.ReadAllText(file, enc).Replace(",1min", ",60sec"), enc)
+                    Dim water As String = WriteLogger("w.csv", "W001", "川", Start, {110.0, 111.0, 112.0})
+                    Dim air As String = WriteLogger("a.csv", "AIR1", "屋上", Start, {100.0, 101.0, 102.0})
+                    For Each logger As String In {water, air}
+                        File.WriteAllText(logger, File.ReadAllText(logger, enc).Replace(",1min", ",60sec"), enc)
                     Next
-                    Drop(s.Form.lstW, Path.Combine(Folder, "w.csv"))
-                    Answer(Sub() Drop(s.Form.lstA, Path.Combine(Folder, "a.csv")), DialogResult.Yes)
+                    Drop(s.Form.lstW, water)
+                    Answer(Sub() Drop(s.Form.lstA, air), DialogResult.Yes)
                     ClickItem(s.Form.lstW, 0)
                     ClickItem(s.Form.lstA, 0)
                     s.Form.btnC.PerformClick()
                     Dim stored As String = Path.Combine(Storage("Cal"), s.Form.lstC.Items(0) & ".csv")
-                    Assert.Equal({"10:0:0,100", "10:1:0,101", "10:2:0,102"}, IO.File.ReadAllLines(stored, enc).Skip(15).Select(Function(line) line.Split(","c)(2) & "," & line.Split(","c)(5)))
+                    Assert.Equal({"10:0:0,100", "10:1:0,101", "10:2:0,102"}, File.ReadAllLines(stored, enc).Skip(15).Select(Function(line) line.Split(","c)(2) & "," & line.Split(","c)(5)))
                     ClickItem(s.Form.lstC, 0)
                     Raise(s.Form.chtC, "DoubleClick", EventArgs.Empty)
                     Assert.Contains("┃全測定期間=2026／01／01 10：00～2026／01／01 10：02", s.Form.chtC.Titles(0).Text.Split({vbCrLf}, StringSplitOptions.None)(5))

@@ -51,9 +51,11 @@ Friend NotInheritable Class Session
     ''' <summary>Starts the program; with fresh, the storage and setting.ini are removed first.</summary>
     Public Sub New(Optional fresh As Boolean = True)
         If fresh Then
-            If Directory.Exists(Folder) Then Process.Start("chattr", "-R -i " & Folder).WaitForExit()
             If Directory.Exists(Application.CommonAppDataPath) Then Directory.Delete(Application.CommonAppDataPath, True)
-            If Directory.Exists(Folder) Then Directory.Delete(Folder, True)
+            If Directory.Exists(Folder) Then
+                Process.Start("chattr", "-R -i " & Folder).WaitForExit()
+                Directory.Delete(Folder, True)
+            End If
         End If
         Directory.CreateDirectory(Folder)
         Form = New frmMain()
@@ -91,6 +93,11 @@ Friend NotInheritable Class Session
         Dim args As Object() = {Message.Create(target.Handle, &H102, New IntPtr(AscW(key)), IntPtr.Zero)}
         GetType(Control).GetMethod("ProcessKeyMessage", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(target, args)
         Application.DoEvents()
+    End Sub
+
+    ''' <summary>Drops a file on a list, as Explorer drops it.</summary>
+    Public Shared Sub Drop(list As ListBox, file As String)
+        Raise(list, "DragDrop", New DragEventArgs(New DataObject(DataFormats.FileDrop, {file}), 0, 0, 0, DragDropEffects.Copy, DragDropEffects.Copy))
     End Sub
 
     Public Shared Sub Mouse(target As Control, eventName As String, button As MouseButtons, x As Integer, y As Integer)
