@@ -8,9 +8,9 @@ Partial Public Class frmMain
     '大気圧データCSV表示
 
     '==================================================================================
-    '1つの表にまとめて CSV保存 btnPutTogether Click
+    '1つの表にまとめて CSV保存　btnPutTogetherC_Click
     '==================================================================================
-    Private Sub btnPutTogether_Click(sender As Object, e As EventArgs) Handles btnPutTogetherC.Click
+    Private Sub btnPutTogetherC_Click(sender As Object, e As EventArgs) Handles btnPutTogetherC.Click
         ' Bounds come from the selection count. With nothing selected these arrays are empty, the
         ' span stays zero, and a single row is written.
         Dim COLLECT_START(CAL_SELECT_CT - 1) As Date

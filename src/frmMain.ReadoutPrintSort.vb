@@ -163,7 +163,7 @@ ErrExit:
     ''' Prints chtW as a single landscape page after the print dialog is confirmed; the page is
     ''' drawn in W_pd_PrintPage.
     ''' </summary>
-    Private Sub btnWprint_Click(sender As Object, e As EventArgs) Handles btnPrintW.Click
+    Private Sub btnPrintW_Click(sender As Object, e As EventArgs) Handles btnPrintW.Click
         Dim pd As New PrintDocument
         AddHandler pd.PrintPage, AddressOf W_pd_PrintPage
         Dim dialog As New PrintDialog
@@ -177,7 +177,7 @@ ErrExit:
         End If
     End Sub
 
-    Private Sub btnAprint_Click(sender As Object, e As EventArgs) Handles btnPrintA.Click
+    Private Sub btnPrintA_Click(sender As Object, e As EventArgs) Handles btnPrintA.Click
         Dim pd As New PrintDocument
         AddHandler pd.PrintPage, AddressOf A_pd_PrintPage
         Dim dialog As New PrintDialog
@@ -191,7 +191,7 @@ ErrExit:
         End If
     End Sub
 
-    Private Sub btnCprint_Click(sender As Object, e As EventArgs) Handles btnPrintC.Click
+    Private Sub btnPrintC_Click(sender As Object, e As EventArgs) Handles btnPrintC.Click
         Dim pd As New PrintDocument
         AddHandler pd.PrintPage, AddressOf C_pd_PrintPage
         Dim dialog As New PrintDialog
@@ -268,8 +268,8 @@ ErrExit:
     ''' Same steps as W_pd_PrintPage, for chtA with the A titles and A_MAX_FG.
     ''' </summary>
     Private Sub A_pd_PrintPage(sender As Object, e As PrintPageEventArgs)
-        Dim W_CUR_WID As Int64 = chtA.Width '印刷完了後、元に戻す
-        Dim W_CUR_HEI As Int64 = chtA.Height '印刷完了後、元に戻す
+        Dim A_CUR_WID As Int64 = chtA.Width '印刷完了後、元に戻す
+        Dim A_CUR_HEI As Int64 = chtA.Height '印刷完了後、元に戻す
 
         If A_MAX_FG = True Then
             chtA.Dock = DockStyle.None
@@ -303,8 +303,8 @@ ErrExit:
         '2015.10.7 END
 
         '大きくしていたグラフを元に戻す
-        chtA.Width = W_CUR_WID
-        chtA.Height = W_CUR_HEI
+        chtA.Width = A_CUR_WID
+        chtA.Height = A_CUR_HEI
         chtA.Visible = True
 
         '印刷を実行
@@ -318,8 +318,8 @@ ErrExit:
     ''' Same steps as W_pd_PrintPage, for chtC with the C titles and C_MAX_FG.
     ''' </summary>
     Private Sub C_pd_PrintPage(sender As Object, e As PrintPageEventArgs)
-        Dim W_CUR_WID As Int64 = chtC.Width '印刷完了後、元に戻す
-        Dim W_CUR_HEI As Int64 = chtC.Height '印刷完了後、元に戻す
+        Dim C_CUR_WID As Int64 = chtC.Width '印刷完了後、元に戻す
+        Dim C_CUR_HEI As Int64 = chtC.Height '印刷完了後、元に戻す
 
         If C_MAX_FG = True Then
             chtC.Dock = DockStyle.None
@@ -353,8 +353,8 @@ ErrExit:
         '2015.10.7 END
 
         '大きくしていたグラフを元に戻す
-        chtC.Width = W_CUR_WID
-        chtC.Height = W_CUR_HEI
+        chtC.Width = C_CUR_WID
+        chtC.Height = C_CUR_HEI
         chtC.Visible = True
 
         '印刷を実行

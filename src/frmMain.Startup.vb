@@ -83,7 +83,7 @@ Partial Public Class frmMain
         End If
     End Sub
 
-    Private Sub frmData1_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub frmMain_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Me.Text = "RALVONIA-GRH02 ■ｸﾞﾗﾌ操作 ﾀﾞﾌﾞﾙｸﾘｯｸ→最大化 P→ﾎﾟｲﾝﾄ表示 L→ﾗｲﾝ表示"
         ' FixedSingle together with MaximizeBox = False stops the user from resizing the window.
         ' Enlarging a chart is left to the double-click noted in the title.
