@@ -366,7 +366,7 @@ ErrExit:
 
     ''' <summary>
     ''' Re-sorts a period list by column p and flips the direction for that list on every call. Each
-    ''' item must read seq┃titen1┃start┃startDate～stopDate, with at least three ┃ and one ～ in the
+    ''' item must read serial┃range┃site┃startDate～stopDate, with at least three ┃ and one ～ in the
     ''' last part. p 0 to 4 picks those five fields as the key; any other p keeps the current order
     ''' but still applies and flips the direction.
     ''' </summary>
@@ -378,16 +378,16 @@ ErrExit:
         Dim w3(4) As Integer
         Dim spoint As Integer
         Dim wpoint As Integer
-        Dim seq As String = "┃"
+        Dim sep As String = "┃"
 
         ' An empty list gives -1, so the arrays have no elements and every loop is skipped.
         Dim ListCount As Long = lst.Items.Count - 1
         Dim beforeIndex As Integer = lst.SelectedIndex
 
         Dim cokW(ListCount) As String 'list格納データ（退避用に使用）
-        Dim seqW(ListCount) As String ''list格納データ（日付シーケンス項目）
-        Dim titen1W(ListCount) As String ''list格納データ（提案１項目）
-        Dim startW(ListCount) As String ''list格納データ（開始日項目）
+        Dim serW(ListCount) As String ''list格納データ（製番項目）
+        Dim rangeW(ListCount) As String ''list格納データ（レンジ項目）
+        Dim titen1W(ListCount) As String ''list格納データ（地点1項目）
         Dim startW2(ListCount) As String '開始の日付格納
         Dim stopW2(ListCount) As String '終了の日付格納
         ' bscr starts as 0..ListCount, so after sorting bscr(i) is the original index of the item
@@ -401,22 +401,22 @@ ErrExit:
             bscr(i2) = i2
             '区切り文字の位置を作成
             spoint = 1
-            wpoint = cokW(i2).IndexOf(seq)
+            wpoint = cokW(i2).IndexOf(sep)
             While 0 <= wpoint
                 w3(spoint) = wpoint
                 spoint = spoint + 1
                 '2周目への設定
-                wpoint = wpoint + seq.Length
+                wpoint = wpoint + sep.Length
                 ' Stops when a separator ends the string, since nothing is left to search.
                 If wpoint >= cokW(i2).Length Then
                     Exit While
                 End If
-                wpoint = cokW(i2).IndexOf(seq, wpoint)
+                wpoint = cokW(i2).IndexOf(sep, wpoint)
             End While
 
-            seqW(i2) = cokW(i2).Substring(0, w3(1))
-            titen1W(i2) = cokW(i2).Substring(w3(1) + 1, w3(2) - w3(1) - 1)
-            startW(i2) = cokW(i2).Substring(w3(2) + 1, w3(3) - w3(2) - 1)
+            serW(i2) = cokW(i2).Substring(0, w3(1))
+            rangeW(i2) = cokW(i2).Substring(w3(1) + 1, w3(2) - w3(1) - 1)
+            titen1W(i2) = cokW(i2).Substring(w3(2) + 1, w3(3) - w3(2) - 1)
             Dim cokWRM As String = cokW(i2).Substring(w3(3) + 1)
 
             '開始データと終了データを分割
@@ -431,25 +431,37 @@ ErrExit:
                 ' from the clone w before each further sort. This way every companion array is
                 ' reordered against the same original key order, and the key array itself ends
                 ' sorted after the last call.
-                w = CType(seqW.Clone, String()) 'ソートのため
+                w = CType(serW.Clone, String()) 'ソートのため
                 '日付でソート
-                Array.Sort(seqW, titen1W)
-                seqW = CType(w.Clone, String())
-                Array.Sort(seqW, startW)
-                seqW = CType(w.Clone, String())
-                Array.Sort(seqW, startW2)
-                seqW = CType(w.Clone, String())
-                Array.Sort(seqW, stopW2)
+                Array.Sort(serW, rangeW)
+                serW = CType(w.Clone, String())
+                Array.Sort(serW, titen1W)
+                serW = CType(w.Clone, String())
+                Array.Sort(serW, startW2)
+                serW = CType(w.Clone, String())
+                Array.Sort(serW, stopW2)
                 '元に戻し用
-                seqW = CType(w.Clone, String())
+                serW = CType(w.Clone, String())
                 ' bscr is sorted last so it records where each item came from; this finds the old
                 ' selection's new position.
-                Array.Sort(seqW, bscr)
+                Array.Sort(serW, bscr)
             Case 1
+                w = CType(rangeW.Clone, String())
+                Array.Sort(rangeW, serW)
+                rangeW = CType(w.Clone, String())
+                Array.Sort(rangeW, titen1W)
+                rangeW = CType(w.Clone, String())
+                Array.Sort(rangeW, startW2)
+                rangeW = CType(w.Clone, String())
+                Array.Sort(rangeW, stopW2)
+                '元に戻し用
+                rangeW = CType(w.Clone, String())
+                Array.Sort(rangeW, bscr)
+            Case 2
                 w = CType(titen1W.Clone, String())
-                Array.Sort(titen1W, seqW)
+                Array.Sort(titen1W, serW)
                 titen1W = CType(w.Clone, String())
-                Array.Sort(titen1W, startW)
+                Array.Sort(titen1W, rangeW)
                 titen1W = CType(w.Clone, String())
                 Array.Sort(titen1W, startW2)
                 titen1W = CType(w.Clone, String())
@@ -457,25 +469,13 @@ ErrExit:
                 '元に戻し用
                 titen1W = CType(w.Clone, String())
                 Array.Sort(titen1W, bscr)
-            Case 2
-                w = CType(startW.Clone, String())
-                Array.Sort(startW, seqW)
-                startW = CType(w.Clone, String())
-                Array.Sort(startW, titen1W)
-                startW = CType(w.Clone, String())
-                Array.Sort(startW, startW2)
-                startW = CType(w.Clone, String())
-                Array.Sort(startW, stopW2)
-                '元に戻し用
-                startW = CType(w.Clone, String())
-                Array.Sort(startW, bscr)
             Case 3
                 w = CType(startW2.Clone, String())
-                Array.Sort(startW2, seqW)
+                Array.Sort(startW2, serW)
+                startW2 = CType(w.Clone, String())
+                Array.Sort(startW2, rangeW)
                 startW2 = CType(w.Clone, String())
                 Array.Sort(startW2, titen1W)
-                startW2 = CType(w.Clone, String())
-                Array.Sort(startW2, startW)
                 startW2 = CType(w.Clone, String())
                 Array.Sort(startW2, stopW2)
                 '元に戻し用
@@ -483,11 +483,11 @@ ErrExit:
                 Array.Sort(startW2, bscr)
             Case 4
                 w = CType(stopW2.Clone, String())
-                Array.Sort(stopW2, seqW)
+                Array.Sort(stopW2, serW)
+                stopW2 = CType(w.Clone, String())
+                Array.Sort(stopW2, rangeW)
                 stopW2 = CType(w.Clone, String())
                 Array.Sort(stopW2, titen1W)
-                stopW2 = CType(w.Clone, String())
-                Array.Sort(stopW2, startW)
                 stopW2 = CType(w.Clone, String())
                 Array.Sort(stopW2, startW2)
                 '元に戻し用
@@ -531,7 +531,7 @@ ErrExit:
             ' Added from the end so the list reads from the largest key down, in line with the
             ' reversed bscr.
             For i2 = ListCount To 0 Step -1
-                lst.Items.Add(seqW(i2).ToString + "┃" + titen1W(i2).ToString + "┃" + startW(i2).ToString + "┃" _
+                lst.Items.Add(serW(i2).ToString + "┃" + rangeW(i2).ToString + "┃" + titen1W(i2).ToString + "┃" _
                               + startW2(i2).ToString + "～" + stopW2(i2).ToString)
             Next i2
 
@@ -552,7 +552,7 @@ ErrExit:
             Next i2
 
             For i2 = 0 To ListCount
-                lst.Items.Add(seqW(i2).ToString + "┃" + titen1W(i2).ToString + "┃" + startW(i2).ToString + "┃" _
+                lst.Items.Add(serW(i2).ToString + "┃" + rangeW(i2).ToString + "┃" + titen1W(i2).ToString + "┃" _
                               + startW2(i2).ToString + "～" + stopW2(i2).ToString)
             Next i2
             If lst.Name = "lstW" Then
