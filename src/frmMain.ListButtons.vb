@@ -381,20 +381,20 @@ Partial Public Class frmMain
                 Next
                 parser3.Close()
 
-                Dim GraphTitle As Boolean
-                GraphTitle = False
+                Dim hasOffsetLevelColumn As Boolean
+                hasOffsetLevelColumn = False
                 '15行目の8列目のデータが有るかを調べる（グラフタイトル）
                 Try
                     Dim cls As Object = cols.Item(14)
                     Dim strItem1 As String = cls(7)
                     strItem1 = Trim(strItem1)
                     If (strItem1 = "") Then
-                        GraphTitle = False
+                        hasOffsetLevelColumn = False
                     Else
-                        GraphTitle = True
+                        hasOffsetLevelColumn = True
                     End If
                 Catch ex As IndexOutOfRangeException
-                    GraphTitle = False
+                    hasOffsetLevelColumn = False
                 End Try
 
                 'CSVファイルを読み込む
@@ -404,40 +404,39 @@ Partial Public Class frmMain
                 ' modified.
                 Dim fileName As String = System.IO.Path.GetTempFileName()
                 Dim sw As New System.IO.StreamWriter(fileName, False, System.Text.Encoding.GetEncoding("shift_jis"))
-                Dim BLnk14 As Boolean
-                Dim BLnk15 As Boolean
-                BLnk14 = True
-                BLnk15 = True
+                Dim hasOffsetLabel As Boolean
+                hasOffsetLabel = True
                 ln = 1
                 Dim line_subSt2 As String
                 Do While (sr.Peek() > -1)
                     line_subSt2 = sr.ReadLine()
                     If ln = 1 Then
-                        ' Row 1 gets the offset label only when it is not already there. BLnk14
-                        ' then turns False, which also makes row 2 get its starting offset value.
+                        ' Row 1 gets the offset label only when it is not already there.
+                        ' hasOffsetLabel then turns False, which also makes row 2 get its starting
+                        ' offset value.
                         If line_subSt2.IndexOf("RALVONIA-GRH-01 水位オフセット(mH2O)") = -1 Then
                             line_subSt2 = line_subSt2 + ",,RALVONIA-GRH-01 水位オフセット(mH2O)"
-                            BLnk14 = False
+                            hasOffsetLabel = False
                         End If
                     End If
 
                     If ln = 2 Then
-                        If BLnk14 = False Then
+                        If hasOffsetLabel = False Then
                             ' The formula below reads L2. The appended 0 lands in L2 only when row
                             ' 2 has exactly ten fields: A to J, then an empty K, then L.
                             line_subSt2 = line_subSt2 + ",,0"              'M14 = 0　のセット
                         End If
                     End If
-                    ' Rows 15 and 16 onward are extended only when GraphTitle is False. A file
-                    ' whose row 15 already has an eighth column is treated as already extended, so
-                    ' saving it again adds no second formula column.
+                    ' Rows 15 and 16 onward are extended only when hasOffsetLevelColumn is False. A
+                    ' file whose row 15 already has an eighth column is treated as already
+                    ' extended, so saving it again adds no second formula column.
                     If ln = 15 Then
-                        If GraphTitle = False Then
+                        If hasOffsetLevelColumn = False Then
                             line_subSt2 = line_subSt2 + ",補正後水位 + 水位オフセット[mH2O]"    'M15 = "補正後水位 + 水位オフセット[mH2O]"　のセット
                         End If
                     End If
                     If ln >= 16 Then
-                        If GraphTitle = False Then                                                           'M16 = =G16+L2　のセット
+                        If hasOffsetLevelColumn = False Then                                                 'M16 = =G16+L2　のセット
                             ' Example: row 20 gets ",=G20+L2", which adds the fixed offset in L2
                             ' to that row's column G. ln counts lines read, so it matches the
                             ' spreadsheet row number.

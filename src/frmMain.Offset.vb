@@ -12,7 +12,7 @@ Partial Public Class frmMain
     'CSVパス
 
     Private Sub btnCofs_Click(sender As Object, e As EventArgs) Handles btnCofs.Click
-        Dim fnaA As String = Me.C_PATH + "\" & Me.lstC.SelectedItem & ".csv"
+        Dim fnaC As String = Me.C_PATH + "\" & Me.lstC.SelectedItem & ".csv"
         Dim tmp As String
 
         '読込データはすべて保持
@@ -20,7 +20,7 @@ Partial Public Class frmMain
 
         Dim fp As FileIO.TextFieldParser = _
         New Microsoft.VisualBasic.FileIO.TextFieldParser _
-        (fnaA, System.Text.Encoding.GetEncoding(932))
+        (fnaC, System.Text.Encoding.GetEncoding(932))
         fp.TextFieldType = _
         Microsoft.VisualBasic.FileIO.FieldType.Delimited
         fp.Delimiters = New String() {","}
@@ -42,25 +42,25 @@ Partial Public Class frmMain
         End Try
 
 
-        Dim isVe As Boolean
-        isVe = False
+        Dim hasOffsetLabel As Boolean
+        hasOffsetLabel = False
         Try
             ' A 12th field on the first line means the offset label was written before, so it must
             ' not be appended again.
             tmp = Trim(datas(0)(11))
-            isVe = True
+            hasOffsetLabel = True
         Catch ex As System.IndexOutOfRangeException
-            isVe = False
+            hasOffsetLabel = False
         End Try
 
-        Dim isSN As Boolean
-        isSN = False
+        Dim hasOffsetValue As Boolean
+        hasOffsetValue = False
         Try
             tmp = Trim(datas(1)(11))
-            isSN = True
+            hasOffsetValue = True
         Catch ex As System.IndexOutOfRangeException
             tmp = 0
-            isSN = False
+            hasOffsetValue = False
         End Try
 
         Dim dtstr As String
@@ -183,7 +183,7 @@ Partial Public Class frmMain
 
 
                     'Reader
-                    Dim sr As New System.IO.StreamReader(fnaA, System.Text.Encoding.GetEncoding("shift_jis"))
+                    Dim sr As New System.IO.StreamReader(fnaC, System.Text.Encoding.GetEncoding("shift_jis"))
                     'Writer
                     Dim fnaOut As String = Path.GetTempFileName()
                     ' Code page 932 and shift_jis are the same encoding, so the rewrite keeps the
@@ -195,11 +195,11 @@ Partial Public Class frmMain
                     Do While sr.Peek() > -1
                         '1行読み込む
                         Dim line As String = sr.ReadLine()
-                        If i = 1 And isVe = False Then
+                        If i = 1 And hasOffsetLabel = False Then
                             line = line + ",,RALVONIA-GRH-01 水位オフセット(mH2O)"
                         End If
                         If (i = 2) Then
-                            If (isSN = False) Then
+                            If (hasOffsetValue = False) Then
                                 ' The two commas leave one empty field before the offset, matching
                                 ' the label the first line gets.
                                 line = line + ",," + C_WATER_OFS
@@ -217,7 +217,7 @@ Partial Public Class frmMain
 
                     ' The whole file is written to a temp file first and then copied over the
                     ' original.
-                    File.Copy(fnaOut, fnaA, True)
+                    File.Copy(fnaOut, fnaC, True)
                     File.Delete(fnaOut)
 
                 End If
