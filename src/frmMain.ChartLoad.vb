@@ -16,15 +16,9 @@ Partial Public Class frmMain
         Dim ar_line As New ArrayList            '読み込んだデータを１行１行入れる配列
         Dim arr() As String
 
-        Dim ar_tmp_diff_date As New ArrayList   '時刻差を１行１行入れる配列  
-        Dim datetime_wk As DateTime
+        Dim d_wk1 As Single                        'フォーマット変換用
 
-        Dim d_wk1, d_wk2 As Single                 'フォーマット変換用
-
-        Dim str_wek As String                      'ワーク用
         Dim str_wek2 As String                     'ワーク用
-        Dim tmp_trget As System.Windows.Forms.DataVisualization.Charting.Chart   'ワーク用
-        Dim tmp_water_offset As Single             '水位補正値ワーク
 
         '補正用
         Dim str_title_s_STA_YMD As String          '標題用データ開始日付変数
@@ -386,8 +380,6 @@ Partial Public Class frmMain
 
             '補正後の空気圧最終サンプリング時刻
             Dim int_time_span As Long '1レコード時間測定インターバル
-            Dim str_insert_period_data_ari As String
-            Dim str_insert_period_data_nasi As String
 
             Dim dt1 As DateTime 'データをループさせながら代入するカウンタ開始時刻
             Dim saishu_jikan As DateTime '較正後の空気圧最終サンプリング時刻  dt1の直前のサンプリング時刻が入る  

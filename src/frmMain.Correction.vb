@@ -126,12 +126,10 @@ Partial Public Class frmMain
         End If
 
         '測定レコード数分の配列を定義
-        Dim W_KATABAN_SUB(W_CT_SUB3 - 1) As String
         Dim W_TEIAI_SUB(W_CT_SUB3 - 1) As String
         Dim W_SOKUTEI_SUB(W_CT_SUB3 - 1) As Date
         Dim W_DATE(CInt(W_CT_SUB2) - 1) As DateTime
         Dim wSA(0 To CInt(W_CT_SUB2) - 1) As String
-        Dim wCB(0 To CInt(W_CT_SUB2) - 1) As String
 
         'wDATE配列定義
         '測定開始日時を配列に格納（0）
@@ -145,7 +143,6 @@ Partial Public Class frmMain
             End If
             '全データを配列に格納
             wSA(wi) = W_KPA(wi)
-            wCB(wi) = W_ONDO(wi)
         Next
 
         'CSV配列読み込み用変数定義
@@ -158,7 +155,6 @@ Partial Public Class frmMain
         For i = 0 To W_CT_SUB3 - 1
             W_SOKUTEI_SUB(i) = empdata(15 + i)(1) & " " & empdata(15 + i)(2)
             W_TEIAI_SUB(i) = empdata(15 + i)(4)
-            W_KATABAN_SUB(i) = empdata(15 + i)(3)
         Next
 
         '水位計算用
@@ -247,8 +243,6 @@ Partial Public Class frmMain
         PrintLine(1, "番号. ,日付,時間,温度[℃],測定圧力[kPa(abs)],基準大気圧[kPa(abs)],補正後水位[mH2O]")  '１５行目
 
 
-        Dim W_INTERVAL_SUB3 As Integer = W_INTERVAL_SUB2
-        Dim W As Integer = 0
         If W_CT_SUB = 0 Then
             FileClose()
             Return CStr(False)
@@ -279,7 +273,7 @@ Partial Public Class frmMain
     End Function
 
     Private Sub btnC_Click(sender As Object, e As EventArgs) Handles btnC.Click
-        Dim gRES As String = fncArrayToCsv()
+        fncArrayToCsv()
     End Sub
 
 End Class

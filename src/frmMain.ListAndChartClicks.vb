@@ -508,11 +508,6 @@ Partial Public Class frmMain
         '　日付      担当    内容
         '　08/02/13  ---------初版
         '===================================================================
-        Dim STA As String                   'StartDate
-        Dim STO As String                   'StopDate
-        Dim STA_2 As String                 'StartDate2
-        Dim STO_2 As String                 'StopDate2
-
         If C_MAX_FG = True Then         '最大化画面（Chatフルスクリーン表示)
             Select Case e.Button
 
@@ -540,21 +535,6 @@ Partial Public Class frmMain
                         End With
                         C_MIGI_CLICK_FG = True
                         '測定期間をリストにセット
-                        STA = C_STA
-                        STO = C_STO
-                        STA = STA.Replace("/", "／")                                                'OS指定文字/および:0を置換
-                        STA = STA.Replace(":", "：")                                                'IIS時には  : / で落ちる
-                        STO = STO.Replace("/", "／")
-                        STO = STO.Replace(":", "：")
-
-                        STA_2 = C_STA_2
-                        STO_2 = C_STO_2
-                        STA_2 = STA_2.Replace("/", "／")    'OS指定文字/および:0を置換
-                        STA_2 = STA_2.Replace(":", "：")    'IIS時には  : / で落ちる
-                        STO_2 = STO_2.Replace("/", "／")
-                        STO_2 = STO_2.Replace(":", "：")
-
-
                         ' The displayed period comes from the first and last of C_CT entries in
                         ' C_NITIJI_W. The array must hold at least C_CT of them.
                         C_STA_V = C_NITIJI_W(0).ToString("yyyy/MM/dd") & " " & C_NITIJI_W(0).ToString("HH:mm")
@@ -567,8 +547,6 @@ Partial Public Class frmMain
                         C_STA_V = C_STA_V.Replace(":", "：")                                                'IIS時には  : / で落ちる
                         C_STO_V = C_STO_V.Replace("/", "／")
                         C_STO_V = C_STO_V.Replace(":", "：")
-                        C_STA_V = C_STA_V
-                        C_STO_V = C_STO_V
 
                         ' Both titles are rebuilt here, so restoring the chart afterwards shows
                         ' the short title with both loggers' serial numbers.

@@ -380,25 +380,6 @@ B:
 
                     i_datacnt = C_X_MAX_NOW - C_X_MIN_NOW + 1
 
-                    Dim C_STA_STR As String, C_STO_STR As String
-                    Dim C_STA_STR2 As String, C_STO_STR2 As String
-
-                    C_STA_STR = C_STA
-                    C_STO_STR = C_STO
-
-                    C_STA_STR = C_STA_STR.Replace("/", "／")
-                    C_STA_STR = C_STA_STR.Replace(":", "：")
-                    C_STO_STR = C_STO_STR.Replace("/", "／")
-                    C_STO_STR = C_STO_STR.Replace(":", "：")
-
-                    C_STA_STR2 = C_STA_2
-                    C_STO_STR2 = C_STO_2
-
-                    C_STA_STR2 = C_STA_STR2.Replace("/", "／")
-                    C_STA_STR2 = C_STA_STR2.Replace(":", "：")
-                    C_STO_STR2 = C_STO_STR2.Replace("/", "／")
-                    C_STO_STR2 = C_STO_STR2.Replace(":", "：")
-
                     ' The shown period comes from the zoomed range in C_NITIJI_W. The device
                     ' periods in the title come from C_STA_G, C_STO_G, C_STA_G_2 and
                     ' C_AIR_LAST_SMPL_TIME.
