@@ -463,7 +463,7 @@ Partial Public Class frmMain
                 Else
                     cht.Series(str_wek2).ChartType = DataVisualization.Charting.SeriesChartType.FastPoint
                 End If
-                cht.Series(str_wek2).XValueMember = W_DS.Tables(0).Columns(0).ColumnName.ToString
+                cht.Series(str_wek2).XValueMember = W_DS.Tables(0).Columns(0).ColumnName
                 ' Grid settings are the same for every column; setting them inside the loop only
                 ' repeats them.
                 cht.ChartAreas(0).AxisX.MajorGrid.Enabled = False
@@ -480,7 +480,7 @@ Partial Public Class frmMain
                 Else
                     cht.Series(str_wek2).ChartType = DataVisualization.Charting.SeriesChartType.FastPoint
                 End If
-                cht.Series(str_wek2).XValueMember = A_DS.Tables(0).Columns(0).ColumnName.ToString
+                cht.Series(str_wek2).XValueMember = A_DS.Tables(0).Columns(0).ColumnName
                 cht.ChartAreas(0).AxisX.MajorGrid.Enabled = False
                 cht.ChartAreas(0).AxisX.MinorGrid.Enabled = False
                 cht.Series(str_wek2).YValueMembers = str_wek2
@@ -494,7 +494,7 @@ Partial Public Class frmMain
                 Else
                     cht.Series(str_wek2).ChartType = DataVisualization.Charting.SeriesChartType.FastPoint
                 End If
-                cht.Series(str_wek2).XValueMember = C_DS.Tables(0).Columns(0).ColumnName.ToString
+                cht.Series(str_wek2).XValueMember = C_DS.Tables(0).Columns(0).ColumnName
                 cht.ChartAreas(0).AxisX.MajorGrid.Enabled = False
                 cht.ChartAreas(0).AxisX.MinorGrid.Enabled = False
                 cht.Series(str_wek2).YValueMembers = str_wek2

@@ -411,7 +411,7 @@ Partial Public Class frmMain
 
         Dim a As Integer
         Dim sw1 As String
-        Dim sw3 As String
+        Dim sw3 As Integer
         Dim sw4 As String
 
         Dim s1 As String = s.Trim

@@ -78,8 +78,8 @@ Partial Public Class frmMain
 
             Dim pointLabel As String = chtW.Series(0).Points(W_PLACE).AxisLabel.Replace(vbCrLf, " ")
 
-            Me.Text = W_TITLE_WORD + pointLabel + " " + Format(chtW.Series(0).Points(W_PLACE).YValues(0), "0.000").ToString _
-                + "kPa " + Format(chtW.Series(1).Points(W_PLACE).YValues(0), "0.000").ToString + "℃"
+            Me.Text = W_TITLE_WORD + pointLabel + " " + Format(chtW.Series(0).Points(W_PLACE).YValues(0), "0.000") _
+                + "kPa " + Format(chtW.Series(1).Points(W_PLACE).YValues(0), "0.000") + "℃"
         End If
         Exit Sub
 
@@ -114,8 +114,8 @@ ErrExit:
 
             Dim pointLabel As String = chtA.Series(0).Points(A_PLACE).AxisLabel.Replace(vbCrLf, " ")
 
-            Me.Text = A_TITLE_WORD + pointLabel + " " + Format(chtA.Series(0).Points(A_PLACE).YValues(0), "0.000").ToString _
-                + "kPa " + Format(chtA.Series(1).Points(A_PLACE).YValues(0), "0.000").ToString + "℃"
+            Me.Text = A_TITLE_WORD + pointLabel + " " + Format(chtA.Series(0).Points(A_PLACE).YValues(0), "0.000") _
+                + "kPa " + Format(chtA.Series(1).Points(A_PLACE).YValues(0), "0.000") + "℃"
         End If
         Exit Sub
 
@@ -150,8 +150,8 @@ ErrExit:
 
             Dim pointLabel As String = chtC.Series(0).Points(C_PLACE).AxisLabel.Replace(vbCrLf, " ")
 
-            Me.Text = C_TITLE_WORD + pointLabel + " " + Format(chtC.Series(0).Points(C_PLACE).YValues(0), "0.000").ToString _
-                + "mH2O " + Format(chtC.Series(1).Points(C_PLACE).YValues(0), "0.000").ToString + "℃"
+            Me.Text = C_TITLE_WORD + pointLabel + " " + Format(chtC.Series(0).Points(C_PLACE).YValues(0), "0.000") _
+                + "mH2O " + Format(chtC.Series(1).Points(C_PLACE).YValues(0), "0.000") + "℃"
         End If
         Exit Sub
 
@@ -531,8 +531,8 @@ ErrExit:
             ' Added from the end so the list reads from the largest key down, in line with the
             ' reversed bscr.
             For i2 = ListCount To 0 Step -1
-                lst.Items.Add(serW(i2).ToString + "┃" + rangeW(i2).ToString + "┃" + titen1W(i2).ToString + "┃" _
-                              + startW2(i2).ToString + "～" + stopW2(i2).ToString)
+                lst.Items.Add(serW(i2) + "┃" + rangeW(i2) + "┃" + titen1W(i2) + "┃" _
+                              + startW2(i2) + "～" + stopW2(i2))
             Next i2
 
             If lst.Name = "lstW" Then
@@ -552,8 +552,8 @@ ErrExit:
             Next i2
 
             For i2 = 0 To ListCount
-                lst.Items.Add(serW(i2).ToString + "┃" + rangeW(i2).ToString + "┃" + titen1W(i2).ToString + "┃" _
-                              + startW2(i2).ToString + "～" + stopW2(i2).ToString)
+                lst.Items.Add(serW(i2) + "┃" + rangeW(i2) + "┃" + titen1W(i2) + "┃" _
+                              + startW2(i2) + "～" + stopW2(i2))
             Next i2
             If lst.Name = "lstW" Then
                 W_DIREC = False
