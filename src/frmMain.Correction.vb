@@ -37,7 +37,7 @@ Partial Public Class frmMain
             C_TITEN1 = fncKinsoku2Byte(C_TITEN1, ":", "：")
             C_TITEN1 = fncKinsoku2Byte(C_TITEN1, "*", "＊")
             C_TITEN1 = fncKinsoku2Byte(C_TITEN1, "?", "？")
-            C_TITEN1 = fncKinsoku2Byte(C_TITEN1, Chr(&H22), Chr(&H8167))
+            C_TITEN1 = fncKinsoku2Byte(C_TITEN1, ControlChars.Quote, Chr(&H8167))
             C_TITEN1 = fncKinsoku2Byte(C_TITEN1, "<", "＜")
             C_TITEN1 = fncKinsoku2Byte(C_TITEN1, ">", "＞")
             C_TITEN1 = fncKinsoku2Byte(C_TITEN1, "|", "｜")

@@ -393,7 +393,7 @@ Partial Public Class frmMain
             s = fncKinsoku2Byte(s, ":", "：")
             s = fncKinsoku2Byte(s, "*", "＊")
             s = fncKinsoku2Byte(s, "?", "？")
-            s = fncKinsoku2Byte(s, Chr(34), Chr(33127))
+            s = fncKinsoku2Byte(s, ControlChars.Quote, Chr(33127))
             s = fncKinsoku2Byte(s, "<", "＜")
             s = fncKinsoku2Byte(s, ">", "＞")
             s = fncKinsoku2Byte(s, "|", "｜")

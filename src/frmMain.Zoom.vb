@@ -554,7 +554,7 @@ C:
         i = lstW.IndexFromPoint(e.Location)
         ' IndexFromPoint returns -1 away from any item. The tooltip is cleared once and not on
         ' every move.
-        If i = -1 Then
+        If i = ListBox.NoMatches Then
 
             If W_BEFORE_TOOL_T <> "" Then
                 ToolTip1.SetToolTip(lstW, "")
