@@ -3,10 +3,6 @@ Imports System.IO
 Partial Public Class frmMain
     Inherits System.Windows.Forms.Form
 
-    '補正後データCSV表示
-
-    '大気圧データCSV表示
-
     '==================================================================================
     '1つの表にまとめて CSV保存　btnPutTogetherC_Click
     '==================================================================================

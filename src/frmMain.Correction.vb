@@ -9,9 +9,6 @@ Imports Microsoft.VisualBasic.FileIO.FileSystem
 Partial Public Class frmMain
     Inherits System.Windows.Forms.Form
 
-    '共有変数定義
-
-
     Function fncArrayToCsv() As String
         'ＣＳＶ出力
         Dim W_CT_SUB As Integer

@@ -9,8 +9,6 @@ Imports System.Text.Encoding
 Partial Public Class frmMain
     Inherits System.Windows.Forms.Form
 
-    'CSVパス
-
     Private Sub btnCofs_Click(sender As Object, e As EventArgs) Handles btnCofs.Click
         Dim fnaC As String = Me.C_PATH + "\" & Me.lstC.SelectedItem & ".csv"
         Dim tmp As String
