@@ -88,7 +88,7 @@ Partial Public Class frmMain
 
         Dim W_DATE_SUB As Date = W_STA
         Dim W_CT_SUB2 As String = W_CT
-        Dim W_CT_SUB3 As Integer
+        Dim A_CT_SUB As Integer
 
         '測定インターバル変換
         Dim W_INTERVAL_SUB As Double
@@ -110,21 +110,21 @@ Partial Public Class frmMain
 
         ' These indices match the row layout written below: row 10 start date, row 6 interval with
         ' unit, row 12 record count, and data from row 16 (index 15).
-        Dim W_DATESTA As Date = empdata(9)(1)
-        Dim W_DATESTO2 As Date
+        Dim A_DATESTA As Date = empdata(9)(1)
+        Dim A_DATESTO As Date
         ' The reference's last time steps its own record count from its start.
-        W_CT_SUB3 = Trim(empdata(11)(1))
+        A_CT_SUB = Trim(empdata(11)(1))
         If empdata(5)(1).indexof("sec") <> -1 Then
-            W_DATESTO2 = W_DATESTA.AddSeconds(Replace(empdata(5)(1), "sec", "") * (W_CT_SUB3 - 1))
+            A_DATESTO = A_DATESTA.AddSeconds(Replace(empdata(5)(1), "sec", "") * (A_CT_SUB - 1))
         ElseIf empdata(5)(1).indexof("min") <> -1 Then
-            W_DATESTO2 = W_DATESTA.AddMinutes(Replace(empdata(5)(1), "min", "") * (W_CT_SUB3 - 1))
+            A_DATESTO = A_DATESTA.AddMinutes(Replace(empdata(5)(1), "min", "") * (A_CT_SUB - 1))
         ElseIf empdata(5)(1).indexof("hour") <> -1 Then
-            W_DATESTO2 = W_DATESTA.AddHours(Replace(empdata(5)(1), "hour", "") * (W_CT_SUB3 - 1))
+            A_DATESTO = A_DATESTA.AddHours(Replace(empdata(5)(1), "hour", "") * (A_CT_SUB - 1))
         End If
 
         '測定レコード数分の配列を定義
-        Dim W_TEIAI_SUB(W_CT_SUB3 - 1) As String
-        Dim W_SOKUTEI_SUB(W_CT_SUB3 - 1) As Date
+        Dim A_TEIAI_SUB(A_CT_SUB - 1) As String
+        Dim A_SOKUTEI_SUB(A_CT_SUB - 1) As Date
         Dim W_DATE(CInt(W_CT_SUB2) - 1) As DateTime
         Dim wSA(0 To CInt(W_CT_SUB2) - 1) As String
 
@@ -144,14 +144,14 @@ Partial Public Class frmMain
 
         'CSV配列読み込み用変数定義
         '測定開始日時を読込み
-        W_SOKUTEI_SUB(0) = W_DATESTA
+        A_SOKUTEI_SUB(0) = A_DATESTA
 
 
         ' Data columns are 1 date, 2 time, 3 temperature and 4 pressure, matching the output
         ' header.
-        For i = 0 To W_CT_SUB3 - 1
-            W_SOKUTEI_SUB(i) = empdata(15 + i)(1) & " " & empdata(15 + i)(2)
-            W_TEIAI_SUB(i) = empdata(15 + i)(4)
+        For i = 0 To A_CT_SUB - 1
+            A_SOKUTEI_SUB(i) = empdata(15 + i)(1) & " " & empdata(15 + i)(2)
+            A_TEIAI_SUB(i) = empdata(15 + i)(4)
         Next
 
         '水位計算用
@@ -159,21 +159,21 @@ Partial Public Class frmMain
         Dim wSATO(0 To CInt(W_CT_SUB2) - 1) As String
 
         '測定データ開始日時がCSV読込み大気圧データの最終日時より後
-        If W_DATE_SUB > W_DATESTA And W_DATE_SUB > W_DATESTO2 Then
+        If W_DATE_SUB > A_DATESTA And W_DATE_SUB > A_DATESTO Then
             '全データがCSV最新大気圧データを適用
             For i2 As Integer = 0 To CInt(W_CT_SUB2) - 1
                 '水位計算,温度×セキ高の係数0.10197
-                wST(i2) = wSA(i2) - W_TEIAI_SUB(CInt(W_CT_SUB3) - 1)
-                wSATO(i2) = W_TEIAI_SUB(CInt(W_CT_SUB3) - 1)
+                wST(i2) = wSA(i2) - A_TEIAI_SUB(A_CT_SUB - 1)
+                wSATO(i2) = A_TEIAI_SUB(A_CT_SUB - 1)
                 pgbC.Value = pgbC.Value + 1
             Next
             '測定データ停止日時がCSV読込み大気圧データの開始日時より前
-        ElseIf W_DATESTO < W_DATESTA And W_DATESTO < W_DATESTO2 Then
+        ElseIf W_DATESTO < A_DATESTA And W_DATESTO < A_DATESTO Then
             '全データがCSV最古大気圧データを適用
             For i2 As Integer = 0 To CInt(W_CT_SUB2) - 1
                 '水位計算,温度×セキ高の係数0.10197
-                wST(i2) = wSA(i2) - W_TEIAI_SUB(0)
-                wSATO(i2) = W_TEIAI_SUB(0)
+                wST(i2) = wSA(i2) - A_TEIAI_SUB(0)
+                wSATO(i2) = A_TEIAI_SUB(0)
                 pgbC.Value = pgbC.Value + 1
             Next
         Else
@@ -182,17 +182,17 @@ Partial Public Class frmMain
             Dim ITa As Integer
             For i2 As Integer = 0 To CInt(W_CT_SUB2) - 1
                 '開始日時～停止日時の間にCSV読込み時の大気圧日時が含まれている
-                If W_CT_SUB3 = 1 Then
-                    wSATO(i2) = W_TEIAI_SUB(0)
+                If A_CT_SUB = 1 Then
+                    wSATO(i2) = A_TEIAI_SUB(0)
                 Else
-                    SAme = W_DATE(i2) - W_SOKUTEI_SUB(0)
-                    For ITa = 0 To CInt(W_CT_SUB3) - 1
-                        SAme = W_DATE(i2) - W_SOKUTEI_SUB(ITa)
+                    SAme = W_DATE(i2) - A_SOKUTEI_SUB(0)
+                    For ITa = 0 To A_CT_SUB - 1
+                        SAme = W_DATE(i2) - A_SOKUTEI_SUB(ITa)
                         '大気圧日時と完全一致した場合
-                        If W_DATE(i2) = W_SOKUTEI_SUB(ITa) Then
+                        If W_DATE(i2) = A_SOKUTEI_SUB(ITa) Then
                             '完全一致した場合
                             '対応インターバル大気圧を設定
-                            wSATO(i2) = W_TEIAI_SUB(ITa)
+                            wSATO(i2) = A_TEIAI_SUB(ITa)
                             Exit For
                         ElseIf ITa > 0 Then
                             ' Nearest-time search that relies on reference timestamps rising. The
@@ -204,7 +204,7 @@ Partial Public Class frmMain
                             If System.Math.Abs(SAme.TotalMinutes) > wsamae Then
                                 '直前の時間より時差が大きくなった場合
                                 '直前のインターバル大気圧を適用
-                                wSATO(i2) = W_TEIAI_SUB(ITa - 1)
+                                wSATO(i2) = A_TEIAI_SUB(ITa - 1)
                                 Exit For
                             End If
                         End If
@@ -212,8 +212,8 @@ Partial Public Class frmMain
                         ' previous reading is never compared.
                         wsamae = System.Math.Abs(SAme.TotalMinutes)
                         '最新大気圧を適用
-                        If ITa = W_CT_SUB3 - 1 Then
-                            wSATO(i2) = W_TEIAI_SUB(W_CT_SUB3 - 1)
+                        If ITa = A_CT_SUB - 1 Then
+                            wSATO(i2) = A_TEIAI_SUB(A_CT_SUB - 1)
                         End If
                     Next
                 End If
