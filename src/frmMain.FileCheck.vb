@@ -126,11 +126,11 @@ Partial Public Class frmMain
     End Sub
 
     ''' <summary>
-    ''' Checks a dropped logger CSV and copies it into the storage folder for list a (0 water, 1
-    ''' barometric, 2 corrected). Returns OK, e1 to e7 or CANCEL; the drop handlers show no message
-    ''' for e6, e7 or CANCEL.
+    ''' Checks a dropped logger CSV and copies it into the storage folder for list listNo (0 water,
+    ''' 1 barometric, 2 corrected). Returns OK, e1 to e7 or CANCEL; the drop handlers show no
+    ''' message for e6, e7 or CANCEL.
     ''' </summary>
-    Private Function fncRFChk(ByVal fn As String, ByVal a As Integer) As String
+    Private Function fncRFChk(ByVal fn As String, ByVal listNo As Integer) As String
         '戻り値	
         '	OK
         '	e1	拡張子異常
@@ -185,7 +185,7 @@ Partial Public Class frmMain
         End Try
 
         ' 補正チェック
-        If a = 2 Then
+        If listNo = 2 Then
             Try
                 ' The values are thrown away. These reads only test that every one of the 13
                 ' header rows has a tenth field; a missing one means the file is not corrected
@@ -238,7 +238,7 @@ Partial Public Class frmMain
                 '水位、大気圧チェック
                 StrWorks0 = Trim(GIKU_txt_data(0)(1))
 
-                If a = 0 Then
+                If listNo = 0 Then
                     ' A model cell containing RALVONIA-00M marks barometric data. In the water list its
                     ' presence needs confirming; in the barometric list its absence does.
                     If StrWorks0.IndexOf("RALVONIA-00M") <> -1 Then
@@ -251,7 +251,7 @@ Partial Public Class frmMain
                             Return "e6"
                         End If
                     End If
-                ElseIf a = 1 Then
+                ElseIf listNo = 1 Then
                     If StrWorks0.IndexOf("RALVONIA-00M") = -1 Then
                         Dim result1 As DialogResult = MessageBox.Show("大気圧データでは無いですが、読み込みますか？",
                                                      "確認",
@@ -275,7 +275,7 @@ Partial Public Class frmMain
             If Trim(GIKU_txt_data(0)(0)) <> "型番" Or Trim(GIKU_txt_data(12)(0)) <> "停止の種類" Then
                 Return "e4"
             End If
-            If a = 0 Then
+            If listNo = 0 Then
                 ' Rows 1, 8, 2, 9 and 10 of column 1 supply the model, range, site and period
                 ' parts of the stored file name.
                 W_SER = Trim(GIKU_txt_data(1)(1))
@@ -291,7 +291,7 @@ Partial Public Class frmMain
                 T3 = CType(W_STO, DateTime)
                 t4 = T2.ToString("yyyy/MM/dd") + " " + T2.ToString("HH:mm")
                 t5 = T3.ToString("yyyy/MM/dd") + " " + T3.ToString("HH:mm")
-            ElseIf a = 1 Then
+            ElseIf listNo = 1 Then
                 A_SER = Trim(GIKU_txt_data(1)(1))
                 A_RANGE = Trim(GIKU_txt_data(8)(1))
                 A_TITEN1 = Trim(GIKU_txt_data(2)(1))
@@ -305,7 +305,7 @@ Partial Public Class frmMain
                 T3 = CType(A_STO, DateTime)
                 t4 = T2.ToString("yyyy/MM/dd") + " " + T2.ToString("HH:mm")
                 t5 = T3.ToString("yyyy/MM/dd") + " " + T3.ToString("HH:mm")
-            ElseIf a = 2 Then
+            ElseIf listNo = 2 Then
                 C_SER = Trim(GIKU_txt_data(1)(1))
                 C_RANGE = Trim(GIKU_txt_data(8)(1))
                 C_TITEN1 = Trim(GIKU_txt_data(2)(1))
@@ -344,11 +344,11 @@ Partial Public Class frmMain
         strFILE_NAME = WS & "┃" & WR & "┃" & T1 & "┃" & t4 & "～"
         strFILE_NAME = strFILE_NAME & t5
 
-        If a = 0 Then
+        If listNo = 0 Then
             PB_PATH = W_PATH
-        ElseIf a = 1 Then
+        ElseIf listNo = 1 Then
             PB_PATH = A_PATH
-        ElseIf a = 2 Then
+        ElseIf listNo = 2 Then
             PB_PATH = C_PATH
         End If
 
