@@ -255,13 +255,11 @@ ErrExit:
         chtW.Visible = True
 
         '印刷を実行
-        Dim image As Image = graphImage
         ' In the default print unit of 1/100 inch this places the 1000×600 image 1 inch from the
         ' top-left corner at 10×6 inches, which fits landscape A4 (about 11.7×8.3 inches).
-        e.Graphics.DrawImage(image, 100, 100, image.Width, image.Height)
+        e.Graphics.DrawImage(graphImage, 100, 100, graphImage.Width, graphImage.Height)
         e.HasMorePages = False
-        ' image and graphImage are the same Bitmap, so this releases it.
-        image.Dispose()
+        graphImage.Dispose()
     End Sub
 
     ''' <summary>
@@ -308,10 +306,9 @@ ErrExit:
         chtA.Visible = True
 
         '印刷を実行
-        Dim image As Image = graphImage
-        e.Graphics.DrawImage(image, 100, 100, image.Width, image.Height)
+        e.Graphics.DrawImage(graphImage, 100, 100, graphImage.Width, graphImage.Height)
         e.HasMorePages = False
-        image.Dispose()
+        graphImage.Dispose()
     End Sub
 
     ''' <summary>
@@ -358,10 +355,9 @@ ErrExit:
         chtC.Visible = True
 
         '印刷を実行
-        Dim image As Image = graphImage
-        e.Graphics.DrawImage(image, 100, 100, image.Width, image.Height)
+        e.Graphics.DrawImage(graphImage, 100, 100, graphImage.Width, graphImage.Height)
         e.HasMorePages = False
-        image.Dispose()
+        graphImage.Dispose()
     End Sub
 
     ''' <summary>
