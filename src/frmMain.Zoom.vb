@@ -270,45 +270,45 @@ A:
                     Me.chtA.Titles.Clear()
                     Me.chtA.Titles.Add(A_G_TITLE_L)
 
-                    Dim i_max As Single
-                    Dim i_min As Single
-                    Dim O_Max As Single
-                    Dim O_Min As Single
+                    Dim all_MAX As Single
+                    Dim all_MIN As Single
+                    Dim all_MAX_o As Single
+                    Dim all_MIN_o As Single
                     Dim WK_CNT As Long
 
-                    i_max = -50.0
-                    i_min = 10000.0
-                    O_Min = 1000
-                    O_Max = -250
+                    all_MAX = -50.0
+                    all_MIN = 10000.0
+                    all_MIN_o = 1000
+                    all_MAX_o = -250
 
                     For WK_CNT = i_min_n - 1 To i_max_n - 1
-                        If A_KPA(WK_CNT) > i_max Then
-                            i_max = A_KPA(WK_CNT)
+                        If A_KPA(WK_CNT) > all_MAX Then
+                            all_MAX = A_KPA(WK_CNT)
                         End If
-                        If A_KPA(WK_CNT) < i_min Then
-                            i_min = A_KPA(WK_CNT)
+                        If A_KPA(WK_CNT) < all_MIN Then
+                            all_MIN = A_KPA(WK_CNT)
                         End If
 
-                        If A_ONDO(WK_CNT) > O_Max Then
-                            O_Max = A_ONDO(WK_CNT)
+                        If A_ONDO(WK_CNT) > all_MAX_o Then
+                            all_MAX_o = A_ONDO(WK_CNT)
                         End If
-                        If A_ONDO(WK_CNT) < O_Min Then
-                            O_Min = A_ONDO(WK_CNT)
+                        If A_ONDO(WK_CNT) < all_MIN_o Then
+                            all_MIN_o = A_ONDO(WK_CNT)
                         End If
                     Next WK_CNT
 
                     ' 10% margin on both sides, widened by 0.1 each way when flat at three
                     ' decimals, as for the water chart.
-                    A_K_MAX_V = ((i_max - i_min) / 10) + i_max
-                    A_K_MIN_V = i_min - ((i_max - i_min) / 10)
+                    A_K_MAX_V = ((all_MAX - all_MIN) / 10) + all_MAX
+                    A_K_MIN_V = all_MIN - ((all_MAX - all_MIN) / 10)
 
                     If Format(A_K_MAX_V, "0.000") = Format(A_K_MIN_V, "0.000") Then
                         A_K_MAX_V = A_K_MAX_V + 0.1
                         A_K_MIN_V = A_K_MIN_V - 0.1
                     End If
 
-                    A_O_MAX_V = ((O_Max - O_Min) / 10) + O_Max
-                    A_O_MIN_V = O_Min - ((O_Max - O_Min) / 10)
+                    A_O_MAX_V = ((all_MAX_o - all_MIN_o) / 10) + all_MAX_o
+                    A_O_MIN_V = all_MIN_o - ((all_MAX_o - all_MIN_o) / 10)
 
                     If Format(A_O_MAX_V, "0.000") = Format(A_O_MIN_V, "0.000") Then
                         A_O_MAX_V = A_O_MAX_V + 0.1
